@@ -83,6 +83,8 @@ Public Property SeparatorText() As String
             Return _GridBackColor
         End Get
         Set(ByVal Value As System.Drawing.Color)
+            _GridBackColor = Value
+            DataGrid.BackgroundColor = Value
         End Set
     End Property
     Public Property GridColor() As System.Drawing.Color
@@ -267,15 +269,15 @@ Public Property CellBorderStyle() As CellBorderType
     End Property
     <System.ComponentModel.Description("Set value to the specified cell")> _
     Public Sub SetColumnsValues(ByVal pRow As Integer, ByVal pCol As Integer, ByVal pValue As String)
-
+        DataGrid.Rows(pRow).Cells(pCol).Value = pValue
     End Sub
     <System.ComponentModel.Description("Get value from the specified cell")> _
 Public Function GetColumnsValues(ByVal pRow As Integer, ByVal pCol As Integer) As String
-
+        Return DataGrid.Rows(pRow).Cells(pCol).Value
     End Function
     <System.ComponentModel.Description("Get Current column number")> _
 Public Function GetCurrentCol() As Integer
-
+        Return DataGrid.CurrentCell.ColumnIndex
     End Function
     <System.ComponentModel.Description("Set Cursor foucus specified cell")> _
 Public Sub SetFocusonCell(ByVal pRow As Integer, ByVal pCol As Integer)

@@ -5,8 +5,6 @@ Imports System.Windows.Forms
 Imports System.Net
 
 Public Class Functions
-    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileString" (ByVal section As String, ByVal key As String, ByVal val As String, ByVal filePath As String) As Long
-    Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileString" (ByVal section As String, ByVal key As String, ByVal def As String, ByVal retVal As StringBuilder, ByVal size As Integer, ByVal filePath As String) As Int32
 
     Public Sub WriteINI(ByVal Section As String, ByVal Key As String, ByVal Value As String, ByVal FilePath As String, Optional ByVal DefaultValue As String = "")
         ' A blank or whitespace-only value is replaced by DefaultValue before writing.

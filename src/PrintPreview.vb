@@ -10,7 +10,6 @@ Public Class PrintPreview
     'function and declarations
     'Interfaces to make screenshots.
     'Declarations for BitBlt API
-    Private Declare Auto Function BitBlt Lib "gdi32.dll" (ByVal hdcDest As IntPtr, ByVal nXDest As Integer, ByVal nYDest As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hdcSrc As IntPtr, ByVal nXSrc As Integer, ByVal nYSrc As Integer, ByVal dwRop As Integer) As Boolean
     Private Declare Auto Function GetWindowDC Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
     'Declarations for paint ScreenShot
     Private Const SRCCOPY As Integer = &HCC0020

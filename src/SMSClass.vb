@@ -318,11 +318,11 @@ out:
                 RecipientNo = revnum(RecipientNo)
 
                 If DCScheme = "08" Then
-                    Message = ConvToblinkhex(Message)
                     TPLength = hex2(Len(Message) * 2)
+                    Message = ConvToblinkhex(Message)
                 Else
-                    Message = ConvToHex(Message)
                     TPLength = hex2(Len(Message))
+                    Message = ConvToHex(Message)
                 End If
 
 
