@@ -1,7 +1,9 @@
 ' Stand-in for MSCommLib.MSComm, the MSComm serial-port ActiveX control, which needs COM. Port n is
 ' the device that the environment variable COMn names, else /dev/ttySn-1; it is opened as a file
-' (Mono's SerialPort can't open a pty) and read on a background thread.
+' (Mono's SerialPort can't open a pty) and read on a background thread, which polls it so that
+' closing the port ends it.
 Imports System.IO
+Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.Threading
 
@@ -11,6 +13,16 @@ Namespace MSCommLib
         Private mStream As FileStream
         Private mReceived As New StringBuilder
         Private mReader As Thread
+        Private mClosing As Boolean
+
+        <StructLayout(LayoutKind.Sequential)>
+        Private Structure PollFd
+            Public Fd As Integer
+            Public Events As Short
+            Public REvents As Short
+        End Structure
+
+        Private Declare Function poll Lib "libc" (ByRef fds As PollFd, ByVal nfds As UInteger, ByVal timeout As Integer) As Integer
 
         Public Property CommPort() As Short = 1
         Public Property Settings() As String = "9600,n,8,1"
@@ -25,12 +37,15 @@ Namespace MSCommLib
                     If String.IsNullOrEmpty(device) Then device = "/dev/ttyS" & (CommPort - 1)
                     ApplySettings(device)
                     mStream = New FileStream(device, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
+                    mClosing = False
                     mReader = New Thread(AddressOf ReadLoop)
                     mReader.IsBackground = True
                     mReader.Start(mStream)
                 ElseIf Not Value And mStream IsNot Nothing Then
                     Dim stream As FileStream = mStream
                     mStream = Nothing
+                    mClosing = True
+                    mReader.Join()
                     stream.Close()
                 End If
             End Set
@@ -55,16 +70,16 @@ Namespace MSCommLib
         Private Sub ReadLoop(ByVal state As Object)
             Dim stream As FileStream = CType(state, FileStream)
             Dim buffer(255) As Byte
-            Try
-                Do
+            Dim fds As New PollFd With {.Fd = stream.SafeFileHandle.DangerousGetHandle().ToInt32(), .Events = 1}
+            While Not mClosing
+                If poll(fds, 1, 20) > 0 Then
                     Dim count As Integer = stream.Read(buffer, 0, buffer.Length)
-                    If count <= 0 Then Exit Do
+                    If count <= 0 Then Exit While
                     SyncLock mReceived
                         mReceived.Append(Encoding.ASCII.GetString(buffer, 0, count))
                     End SyncLock
-                Loop
-            Catch ex As Exception When TypeOf ex Is IOException Or TypeOf ex Is ObjectDisposedException
-            End Try
+                End If
+            End While
         End Sub
 
         Public WriteOnly Property Output() As String
