@@ -34,6 +34,9 @@ Public Class Register
 15:             objKeyRegistor.lblRegCode.Tag = MRegCode
 16:             objKeyRegistor.lblRegCode.Text = DRegCode
 17:             objKeyRegistor.ShowDialog()
+                ' A dialog is not disposed when it closes; left to the finalizer, Mono's Form
+                ' disposal fails on the finalizer thread and ends the program.
+                objKeyRegistor.Dispose()
 18:
             End If
         Catch ex As Exception
