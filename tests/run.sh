@@ -41,8 +41,9 @@ fi
 
 export COM5=$run/gsm PDU_LOG=$run/pdu.log SMTP_LOG=$run/smtp.log
 export PDF_DIR=$(getent passwd "$(id -un)" | cut -d: -f6)/PDF
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+# The runner sits beside the tests, so the grid settings file lands there (Application.StartupPath).
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/bin/Debug/net48/
 # The tests keep their own registry: Mono keeps it under $HOME.
 # A window manager makes a form active, so that SendKeys reaches it.
 HOME=$(mktemp -d) MONO_IOMAP=all xvfb-run -a bash -c 'matchbox-window-manager -use_titlebar no >/dev/null 2>&1 & sleep 1
-  exec mono --debug "$@"' - "$runner" tests/bin/Debug/net48/Tests.dll -parallel none "$@"
+  exec mono --debug "$@"' - tests/bin/Debug/net48/xunit.console.exe tests/bin/Debug/net48/Tests.dll -parallel none "$@"
