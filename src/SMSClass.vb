@@ -239,8 +239,9 @@ out:
                     Else
                     End If
                 Loop Until InStr(Buffer, "OK")
-                ' Takes the two characters after the first comma and appends "%".
-                SignalStrength = Mid(Buffer, InStr(Buffer, ",") + 1, 2) + "%"
+                ' Takes the number after the colon, the first field (rssi) of "+CSQ: <rssi>,<ber>",
+                ' and appends "%".
+                SignalStrength = Val(Mid(Buffer, InStr(Buffer, ":") + 1)) & "%"
             End If
         End With
 out:
@@ -315,6 +316,7 @@ out:
                 End If
 
                 SMSCpdu = revnum(SMSCentreNumber_)
+                Dim RecLengthhex As String = hex2(Len(RecipientNo))
                 RecipientNo = revnum(RecipientNo)
 
                 If DCScheme = "08" Then
@@ -331,7 +333,7 @@ out:
                 ' Fields in order: first octet, message reference 00, address length, address
                 ' type, swapped address, protocol id 00, coding scheme, the hex2(PortNo) value,
                 ' the user data length and the user data.
-                pdu = TypeCode & "00" & hex2(Len(RecipientNo)) & RecTypeCode & RecipientNo & "00" & DCScheme & TPLengthhex & TPLength & Message
+                pdu = TypeCode & "00" & RecLengthhex & RecTypeCode & RecipientNo & "00" & DCScheme & TPLengthhex & TPLength & Message
                 ' AT+CMGS expects the length in octets without the SMSC part, so it is measured
                 ' before "0791" and the centre number are prepended.
                 smsclength = Len(pdu) / 2

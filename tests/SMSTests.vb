@@ -18,7 +18,7 @@ Public Class SMSTests
             Assert.Equal("SIMCOM_Ltd", sms.Manufacturer())
             Assert.Equal("AIRTEL", sms.ServiceProvider())
             Assert.Equal("100%", sms.BatteryLevel())
-            Assert.Equal("99%", sms.SignalStrength())
+            Assert.Equal("21%", sms.SignalStrength())
         Finally
             Assert.True(sms.Close())
         End Try
@@ -53,6 +53,9 @@ Public Class SMSTests
         ' Centre, SMS-SUBMIT, the 12-digit recipient as type 91, then the length and the packed text.
         Assert.Equal("0791" & "198954800660" & "31" & "00" & "0C" & "91" & "198967452301" & "00" & "00" & "05" & "19" & packed, pdu)
         Assert.Equal(Text, Unpack(packed, Text.Length))
+        ' An odd-length number: its length counts the digits, not the F that pads the swapped form.
+        Assert.True(sms.SendSMS("09443012345", "Stock low: rice"))
+        Assert.StartsWith("0791" & "198954800660" & "31" & "00" & "0B" & "81" & "9044032143F5" & "00", IO.File.ReadAllLines(log).Last())
         Assert.Equal("E834", sms.ConvToHex("hi"))
     End Sub
 
