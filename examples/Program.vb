@@ -41,7 +41,7 @@ Module Program
             NewButton("Grid options", 10, AddressOf OpenGridOptions),
             NewButton("FlexGrid options", 130, AddressOf OpenFlexGridOptions),
             NewButton("Print preview", 250, AddressOf OpenPrintPreview),
-            NewButton("Mail manager", 370, Sub() Call New Email().Show())})
+            NewButton("Mail manager", 370, AddressOf OpenMailManager)})
         Application.Run(MainForm)
     End Sub
 
@@ -71,5 +71,13 @@ Module Program
         Preview.LoadGrid(Grid)
         Preview.ApplyPrintAttributes()
         Preview.Show()
+    End Sub
+
+    Private Sub OpenMailManager(ByVal sender As Object, ByVal e As EventArgs)
+        Dim Mail As New Email
+        ' The MariaDB login and the SMTP server that tests/run.sh starts on this machine.
+        Mail.MySQLProperties("localhost", "velberel", "velberel", "3306")
+        Mail.MailProperties("Example", "office@example.com", "127.0.0.1", "mailer", "secret", "2525")
+        Mail.Show()
     End Sub
 End Module
