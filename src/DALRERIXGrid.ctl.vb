@@ -51,8 +51,8 @@
     Dim _SeparatorText As String = "$"
     Dim _ColumnFormat() As String
     Dim _DataCollection() As String
-    Dim _ExemptColumn() As String
-    Dim _NumeriColumn() As String
+    Dim _ExemptColumn() As String = {}
+    Dim _NumeriColumn() As String = {}
 
     Dim _ColArray() As String
     Dim _LastCols As Integer
@@ -305,7 +305,8 @@ Public Sub SetCurrentCol(ByVal pCol As Integer)
     <System.ComponentModel.Description("Set Font Bold specified cell")> _
    Public Sub SetCellBold(ByVal pRow As Integer, ByVal pCol As Integer)
         Dim pFont As System.Drawing.Font
-        pFont = New System.Drawing.Font(DataGrid.Rows(pRow).Cells(pCol).Style.Font, System.Drawing.FontStyle.Bold)
+        ' The cell's own style has no font until one is set, so the font it shows is taken.
+        pFont = New System.Drawing.Font(DataGrid.Rows(pRow).Cells(pCol).InheritedStyle.Font, System.Drawing.FontStyle.Bold)
         DataGrid.Rows(pRow).Cells(pCol).Style.Font = pFont
     End Sub
     <System.ComponentModel.Description("Get Current row number")> _
@@ -480,8 +481,7 @@ skipfoundeditstart2:
     End Sub
     ''' <summary>
     ''' Column numbers are zero-based grid indexes. Val reads the leading number, so " 3" matches
-    ''' column 3. ExcemptColumns must have been assigned first, since only its setter fills the
-    ''' array.
+    ''' column 3. Until ExcemptColumns is assigned, no column is exempt.
     ''' </summary>
     Private Function isExemptCol(ByVal pCol As Integer) As Boolean
         Dim i As Integer
@@ -496,7 +496,7 @@ skipfoundeditstart2:
 skipexemptcolcheck:
     End Function
     ''' <summary>
-    ''' Same matching rules as isExemptCol. NumericColumns must have been assigned first.
+    ''' Same matching rules as isExemptCol. Until NumericColumns is assigned, no column is numeric.
     ''' </summary>
     Private Function isNumericCol(ByVal pCol As Integer) As Boolean
         Dim i As Integer
@@ -561,8 +561,10 @@ skipnumericcolcheck:
     ''' <summary>
     ''' Every keystroke is written into the current cell at once; there is no separate commit step.
     ''' Columns are read-only, but that only blocks grid editing, not setting Value from code.
+    ''' With no current cell, as after the rows are cleared, the text goes nowhere.
     ''' </summary>
     Private Sub EditBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditBox.TextChanged
+        If DataGrid.CurrentCell Is Nothing Then Exit Sub
         DataGrid.Item(DataGrid.CurrentCell.ColumnIndex, DataGrid.CurrentCell.RowIndex).Value = EditBox.Text
     End Sub
     Private Sub DALRERIXGrid_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter

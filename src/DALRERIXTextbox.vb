@@ -228,6 +228,8 @@ Public Class DALRERIXTextbox
     ''' returns True, so the move depends only on AllowEnterKey.
     ''' </summary>
     Private Sub DALRERIXTextbox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        ' The Yes/No flip on key release works from the text shown before the key.
+        pLastText = Me.Text
         If e.KeyCode = Keys.Enter Then
             If Text1Validate() Then
                 If pAllowEnterKey Then
@@ -331,7 +333,8 @@ Public Class DALRERIXTextbox
 
     ''' <summary>
     ''' Parses the same way as SetDate, but empty input is first replaced by today, FromDate or
-    ''' ToDate, a bad month becomes April, and the year always comes from the financial year.
+    ''' ToDate, a bad month becomes April, and the year always comes from the financial year. The
+    ''' date is returned in DateFormat, or empty when it falls outside BeginDate to EndDate.
     ''' </summary>
     Function SetDateSetDateFormat(ByVal pdtDate As String, ByVal BeginDate As Date, ByVal EndDate As Date, ByVal pDateModeCondition As Date_Mode) As String
 
@@ -440,6 +443,7 @@ Public Class DALRERIXTextbox
         End If
 
         dtDate = New Date(CInt(Val(mYear)), CInt(Val(mMonth)), CInt(Val(mDay)))
+        SetDateSetDateFormat = Format(dtDate, pDateFormat)
 
     End Function
 
@@ -544,10 +548,12 @@ Public Class DALRERIXTextbox
         End If
 
         ' A typed year is used only when DateValidation is off and at least 8 characters were
-        ' typed. The last four characters are the year, so "12/11/2024" gives 2024.
+        ' typed. The last four characters are the year, so "12/11/2024" gives 2024; when they are
+        ' not four digits, the last two are a two-digit year, so "12/11/24" gives 2024 as well.
         If Len(mInput) >= 8 Then
             If Not pDateValidation Then
                 mYear = Microsoft.VisualBasic.Right(mInput, 4)
+                If Not mYear Like "####" Then mYear = Year(DateSerial(Val(Microsoft.VisualBasic.Right(mInput, 2)), 1, 1))
                 If Val(mYear) = 0 Then
                 Else
                     SetDate = Trim(mDay & "/" & mMonth & "/" & mYear)

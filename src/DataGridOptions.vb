@@ -41,6 +41,8 @@ Public Class DataGridOptions
     End Sub
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 
+        ' The setting is built afresh on every save of this dialog.
+        lstrTemp = ""
         ' RowCount - 2 skips the trailing new-row placeholder.
         For linti = 0 To DataGridView1.RowCount - 2
             If DataGridView1.Item(1, linti).Value = "True" Then

@@ -20,7 +20,9 @@ Public Class Email
     Dim MySQLServer As String = "localhost"
     Dim MySQLPort As String = "3306"
     Dim MySQLUser As String = "root"
-    Dim MySQLPassword As String = "MYSQL_PASSWORD"
+    ' The passwords come from the host program's settings (appSettings in its .config file).
+    Dim MySQLPassword As String = Configuration.ConfigurationManager.AppSettings("MySQLPassword")
+    Dim MailDBPassword As String = Configuration.ConfigurationManager.AppSettings("MailDBPassword")
 
     Private Function MailCommand(ByVal pSql As String, ByVal ParamArray pValues() As String) As ADODB.Command
         Dim cmdMail As New ADODB.Command()
@@ -72,6 +74,9 @@ Public Class Email
                 smtp.UseDefaultCredentials = False
                 smtp.Credentials = SMTPUserInfo
                 smtp.Send(mail)
+                ' Disposing the message closes its attachment files.
+                mail.Dispose()
+                smtp.Dispose()
                 Application.DoEvents()
                 SendMail = True
 
@@ -82,6 +87,7 @@ Public Class Email
             MsgBox(Err.Description, MsgBoxStyle.Critical, Ptitle)
             SendMail = False
         Finally
+            If RsCode.State = ADODB.ObjectStateEnum.adStateOpen Then RsCode.Close()
             RsCode = Nothing
         End Try
     End Function
@@ -198,13 +204,13 @@ Public Class Email
                     'Creating table in MySQL for first time
                     cnMail.Open("DRIVER={MySQL ODBC 5.1 Driver};user=" & MySQLUser & ";password=" & MySQLPassword & ";server=" & MySQLServer & ";option=20499;port=" & MySQLPort)
                     cnMail.Execute("CREATE DATABASE mail")
-                    cnMail.Execute("grant all Privileges on mail.* to 'liame' identified by 'MAIL_DB_PASSWORD'")
-                    cnMail.Execute("CREATE TABLE IF NOT EXISTS mail.`outbox`(mail_id long,mail_from char(100),mail_to char(250),mail_subject char(250),mail_message text(3000),mail_attachement char(250),mail_status int,mail_server char(100),mail_port int,mail_user char(100),mail_password char(100),project_name char(100),category char(100)) TYPE=InnoDB;")
+                    MailCommand("grant all Privileges on mail.* to 'liame' identified by ?", MailDBPassword).Execute()
+                    cnMail.Execute("CREATE TABLE IF NOT EXISTS mail.`outbox`(mail_id bigint,mail_from char(100),mail_to char(250),mail_subject char(250),mail_message text(3000),mail_attachement char(250),mail_status int,mail_server char(100),mail_port int,mail_user char(100),mail_password char(100),project_name char(100),category char(100)) ENGINE=InnoDB;")
                     cnMail.Close()
                     isDBFound = True
                 End If
             End If
-            If isDBFound Then cnMail.Open("DRIVER={MySQL ODBC 5.1 Driver};SERVER=" & MySQLServer & ";DATABASE=mail;UID=liame;PWD=MAIL_DB_PASSWORD;OPTION=3;port=" & MySQLPort)
+            If isDBFound Then cnMail.Open("DRIVER={MySQL ODBC 5.1 Driver};SERVER=" & MySQLServer & ";DATABASE=mail;UID=liame;PWD=" & MailDBPassword & ";OPTION=3;port=" & MySQLPort)
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Information, Ptitle)
         End Try

@@ -32,15 +32,15 @@ Public Class ExportTally
         OutputFile.WriteLine("<REQUESTDATA>")
         OutputFile.WriteLine("<TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
         ' The group name fills NAME, RESERVEDNAME and the name list alike.
-        OutputFile.WriteLine("<GROUP NAME=""" & GroupName & """ RESERVEDNAME=""" & GroupName & """>")
+        OutputFile.WriteLine("<GROUP NAME=""" & Security.SecurityElement.Escape(GroupName) & """ RESERVEDNAME=""" & Security.SecurityElement.Escape(GroupName) & """>")
         OutputFile.WriteLine("<NAME.LIST>")
-        OutputFile.WriteLine("<NAME>" & GroupName & "</NAME>")
+        OutputFile.WriteLine("<NAME>" & Security.SecurityElement.Escape(GroupName) & "</NAME>")
         OutputFile.WriteLine("</NAME.LIST>")
         ' A blank or whitespace-only parent writes an empty PARENT element.
         If Trim(ParentName) = "" Then
             OutputFile.WriteLine("<PARENT/>")
         Else
-            OutputFile.WriteLine("<PARENT>" & ParentName & "</PARENT>")
+            OutputFile.WriteLine("<PARENT>" & Security.SecurityElement.Escape(ParentName) & "</PARENT>")
         End If
         OutputFile.WriteLine("<ISDEEMEDPOSITIVE>No</ISDEEMEDPOSITIVE>")
         OutputFile.WriteLine("<ISSUBLEDGER>No</ISSUBLEDGER>")
@@ -62,13 +62,13 @@ Public Class ExportTally
 
         OutputFile.WriteLine("<REQUESTDATA>")
         OutputFile.WriteLine("<TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
-        OutputFile.WriteLine("<LEDGER NAME=""" & LedgerName & """ RESERVEDNAME=""" & LedgerName & """>")
+        OutputFile.WriteLine("<LEDGER NAME=""" & Security.SecurityElement.Escape(LedgerName) & """ RESERVEDNAME=""" & Security.SecurityElement.Escape(LedgerName) & """>")
         OutputFile.WriteLine("<NAME.LIST>")
-        OutputFile.WriteLine("<NAME>" & LedgerName & "</NAME>")
+        OutputFile.WriteLine("<NAME>" & Security.SecurityElement.Escape(LedgerName) & "</NAME>")
         OutputFile.WriteLine("</NAME.LIST>")
         OutputFile.WriteLine("<ISINTERESTON>No</ISINTERESTON>")
         ' The parent is written as given, even when blank.
-        OutputFile.WriteLine("<PARENT>" & ParentName & "</PARENT>")
+        OutputFile.WriteLine("<PARENT>" & Security.SecurityElement.Escape(ParentName) & "</PARENT>")
         OutputFile.WriteLine("<CURRENCYNAME>Rs</CURRENCYNAME>")
         OutputFile.WriteLine("<ISBILLWISEON>No</ISBILLWISEON>")
         OutputFile.WriteLine("<ISCOSTCENTRESON>Yes</ISCOSTCENTRESON>")
@@ -108,11 +108,11 @@ Public Class ExportTally
         OutputFile.WriteLine("<TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
         ' REMOTEID and GUID come only from VoucherID, so every action on one ID carries the same
         ' identifier.
-        OutputFile.WriteLine("<VOUCHER REMOTEID=""" & Trim(VuncherGUID) & """ VCHTYPE=""" & Trim(VucherType) & """ ACTION=""" & TypeOfOperation & """>")
+        OutputFile.WriteLine("<VOUCHER REMOTEID=""" & Trim(VuncherGUID) & """ VCHTYPE=""" & Security.SecurityElement.Escape(Trim(VucherType)) & """ ACTION=""" & TypeOfOperation & """>")
         OutputFile.WriteLine("<ISOPTIONAL>No</ISOPTIONAL>")
         OutputFile.WriteLine("<USEFORGAINLOSS>No</USEFORGAINLOSS>")
         OutputFile.WriteLine("<USEFORCOMPOUND>No</USEFORCOMPOUND>")
-        OutputFile.WriteLine("<VOUCHERTYPENAME>" & Trim(VucherType) & "</VOUCHERTYPENAME>")
+        OutputFile.WriteLine("<VOUCHERTYPENAME>" & Security.SecurityElement.Escape(Trim(VucherType)) & "</VOUCHERTYPENAME>")
         OutputFile.WriteLine("<DATE>" & Format(VoucherDate, "yyyyMMdd") & "</DATE>")
         OutputFile.WriteLine("<EFFECTIVEDATE>" & Format(VoucherDate, "yyyyMMdd") & "</EFFECTIVEDATE>")
         OutputFile.WriteLine("<ISCANCELLED>No</ISCANCELLED>")
@@ -121,8 +121,8 @@ Public Class ExportTally
         OutputFile.WriteLine("<ISINVOICE>No</ISINVOICE>")
         OutputFile.WriteLine("<DIFFACTUALQTY>No</DIFFACTUALQTY>")
         OutputFile.WriteLine("<VOUCHERNUMBER>" & Trim(Str(VoucherID)) & "</VOUCHERNUMBER>")
-        OutputFile.WriteLine("<PARTYLEDGERNAME>" & Trim(PartyLedger) & "</PARTYLEDGERNAME>")
-        OutputFile.WriteLine("<NARRATION>" & Trim(Narration) & "</NARRATION>")
+        OutputFile.WriteLine("<PARTYLEDGERNAME>" & Security.SecurityElement.Escape(Trim(PartyLedger)) & "</PARTYLEDGERNAME>")
+        OutputFile.WriteLine("<NARRATION>" & Security.SecurityElement.Escape(Trim(Narration)) & "</NARRATION>")
         OutputFile.WriteLine("<GUID>" & Trim(VuncherGUID) & "</GUID>")
         OutputFile.WriteLine("<ALTERID>" & Trim(Str(VoucherID)) & "</ALTERID>")
 
@@ -137,7 +137,7 @@ Public Class ExportTally
             OutputFile.WriteLine("<REMOVEZEROENTRIES>No</REMOVEZEROENTRIES>")
             OutputFile.WriteLine("<ISDEEMEDPOSITIVE>Yes</ISDEEMEDPOSITIVE>")
             OutputFile.WriteLine("<LEDGERFROMITEM>No</LEDGERFROMITEM>")
-            OutputFile.WriteLine("<LEDGERNAME>" & Trim(Microsoft.VisualBasic.Left(AllEntries(I), 50)) & "</LEDGERNAME>")
+            OutputFile.WriteLine("<LEDGERNAME>" & Security.SecurityElement.Escape(Trim(Microsoft.VisualBasic.Left(AllEntries(I), 50))) & "</LEDGERNAME>")
             ' Unparsable text gives 0, and 250 is written as 250.00.
             OutputFile.WriteLine("<AMOUNT>" & Format(Val(Microsoft.VisualBasic.Right(AllEntries(I), 20)), "0.00") & "</AMOUNT>")
             OutputFile.WriteLine("</ALLLEDGERENTRIES.LIST>")

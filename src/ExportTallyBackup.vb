@@ -34,16 +34,16 @@ Public Class ExportTallyBackup
         OutputFile.WriteLine("    <REQUESTDATA>")
         OutputFile.WriteLine("        <TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
         ' The group name fills NAME, RESERVEDNAME and the name list alike.
-        OutputFile.WriteLine("            <GROUP NAME=""" & GroupName & """ RESERVEDNAME=""" & GroupName & """>")
+        OutputFile.WriteLine("            <GROUP NAME=""" & Security.SecurityElement.Escape(GroupName) & """ RESERVEDNAME=""" & Security.SecurityElement.Escape(GroupName) & """>")
         OutputFile.WriteLine("                <NAME.LIST>")
-        OutputFile.WriteLine("                    <NAME>" & GroupName & "</NAME>")
+        OutputFile.WriteLine("                    <NAME>" & Security.SecurityElement.Escape(GroupName) & "</NAME>")
         OutputFile.WriteLine("                </NAME.LIST>")
         ' A blank or whitespace-only parent writes an empty PARENT element, not one holding
         ' spaces.
         If Trim(ParentName) = "" Then
             OutputFile.WriteLine("                <PARENT/>")
         Else
-            OutputFile.WriteLine("                <PARENT>" & ParentName & "</PARENT>")
+            OutputFile.WriteLine("                <PARENT>" & Security.SecurityElement.Escape(ParentName) & "</PARENT>")
         End If
         OutputFile.WriteLine("                <ISDEEMEDPOSITIVE>No</ISDEEMEDPOSITIVE>")
         OutputFile.WriteLine("                <ISSUBLEDGER>No</ISSUBLEDGER>")
@@ -65,13 +65,13 @@ Public Class ExportTallyBackup
 
         OutputFile.WriteLine("    <REQUESTDATA>")
         OutputFile.WriteLine("        <TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
-        OutputFile.WriteLine("            <LEDGER NAME=""" & LedgerName & """ RESERVEDNAME=""" & LedgerName & """>")
+        OutputFile.WriteLine("            <LEDGER NAME=""" & Security.SecurityElement.Escape(LedgerName) & """ RESERVEDNAME=""" & Security.SecurityElement.Escape(LedgerName) & """>")
         OutputFile.WriteLine("                <NAME.LIST>")
-        OutputFile.WriteLine("                    <NAME>" & LedgerName & "</NAME>")
+        OutputFile.WriteLine("                    <NAME>" & Security.SecurityElement.Escape(LedgerName) & "</NAME>")
         OutputFile.WriteLine("                </NAME.LIST>")
         OutputFile.WriteLine("                <ISINTERESTON>No</ISINTERESTON>")
         ' Unlike ExportGroup, the parent is written as given, even when blank.
-        OutputFile.WriteLine("                <PARENT>" & ParentName & "</PARENT>")
+        OutputFile.WriteLine("                <PARENT>" & Security.SecurityElement.Escape(ParentName) & "</PARENT>")
         OutputFile.WriteLine("                <CURRENCYNAME>Rs</CURRENCYNAME>")
         OutputFile.WriteLine("                <ISBILLWISEON>No</ISBILLWISEON>")
         OutputFile.WriteLine("                <ISCOSTCENTRESON>Yes</ISCOSTCENTRESON>")
@@ -112,11 +112,11 @@ Public Class ExportTallyBackup
         OutputFile.WriteLine("        <TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
         ' REMOTEID and GUID depend on VoucherID alone, so Create, Alter and Delete for one ID
         ' carry the same identifier.
-        OutputFile.WriteLine("            <VOUCHER REMOTEID=""" & Trim(VuncherGUID) & """ VCHTYPE=""" & Trim(VucherType) & """ ACTION=""" & TypeOfOperation & """>")
+        OutputFile.WriteLine("            <VOUCHER REMOTEID=""" & Trim(VuncherGUID) & """ VCHTYPE=""" & Security.SecurityElement.Escape(Trim(VucherType)) & """ ACTION=""" & TypeOfOperation & """>")
         OutputFile.WriteLine("                <ISOPTIONAL>No</ISOPTIONAL>")
         OutputFile.WriteLine("                <USEFORGAINLOSS>No</USEFORGAINLOSS>")
         OutputFile.WriteLine("                <USEFORCOMPOUND>No</USEFORCOMPOUND>")
-        OutputFile.WriteLine("                <VOUCHERTYPENAME>" & Trim(VucherType) & "</VOUCHERTYPENAME>")
+        OutputFile.WriteLine("                <VOUCHERTYPENAME>" & Security.SecurityElement.Escape(Trim(VucherType)) & "</VOUCHERTYPENAME>")
         ' yyyyMMdd gives eight digits with no separators. The same value fills DATE and
         ' EFFECTIVEDATE.
         OutputFile.WriteLine("                <DATE>" & Format(VoucherDate, "yyyyMMdd") & "</DATE>")
@@ -128,8 +128,8 @@ Public Class ExportTallyBackup
         OutputFile.WriteLine("                <DIFFACTUALQTY>No</DIFFACTUALQTY>")
         ' VOUCHERNUMBER and ALTERID use the unpadded ID.
         OutputFile.WriteLine("                <VOUCHERNUMBER>" & Trim(Str(VoucherID)) & "</VOUCHERNUMBER>")
-        OutputFile.WriteLine("                <PARTYLEDGERNAME>" & Trim(PartyLedger) & "</PARTYLEDGERNAME>")
-        OutputFile.WriteLine("                <NARRATION>" & Trim(Narration) & "</NARRATION>")
+        OutputFile.WriteLine("                <PARTYLEDGERNAME>" & Security.SecurityElement.Escape(Trim(PartyLedger)) & "</PARTYLEDGERNAME>")
+        OutputFile.WriteLine("                <NARRATION>" & Security.SecurityElement.Escape(Trim(Narration)) & "</NARRATION>")
         OutputFile.WriteLine("                <GUID>" & Trim(VuncherGUID) & "</GUID>")
         OutputFile.WriteLine("                <ALTERID>" & Trim(Str(VoucherID)) & "</ALTERID>")
 
@@ -146,7 +146,7 @@ Public Class ExportTallyBackup
             OutputFile.WriteLine("                    <REMOVEZEROENTRIES>No</REMOVEZEROENTRIES>")
             OutputFile.WriteLine("                    <ISDEEMEDPOSITIVE>Yes</ISDEEMEDPOSITIVE>")
             OutputFile.WriteLine("                    <LEDGERFROMITEM>No</LEDGERFROMITEM>")
-            OutputFile.WriteLine("                    <LEDGERNAME>" & Trim(Microsoft.VisualBasic.Left(AllEntries(I), 50)) & "</LEDGERNAME>")
+            OutputFile.WriteLine("                    <LEDGERNAME>" & Security.SecurityElement.Escape(Trim(Microsoft.VisualBasic.Left(AllEntries(I), 50))) & "</LEDGERNAME>")
             ' Val reads the leading number and gives 0 for text it cannot parse. "0.00" then fixes
             ' two decimals, so 1500.5 becomes 1500.50. An entry shorter than 20 characters passes
             ' its whole text, name included, to Val.

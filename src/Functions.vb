@@ -42,7 +42,9 @@ Public Class Functions
             I_ONE_TO_NINE = Split(" One, Two, Three, Four, Five, Six, Seven, Eight, Nine, Ten", ",")
             I_TEN_TO_NINETEEN = Split(" Eleven, Twelve, Thirteen, Fourteen, Fifteen, Sixteen, Seventeen, Eighteen, Nineteen", ",")
             Dim Number(0 To 4) As Integer, Actual_String(0 To 4) As String
-            IntegerPart = Int(Val(pValue))
+            ' Rupees are taken after the same rounding to two places as the paise, so 12.999 gives
+            ' 13 rupees and no paise.
+            IntegerPart = Int(Math.Round(Val(pValue), 2, MidpointRounding.AwayFromZero))
             ' Format rounds to two places, so paise are always 0 to 99. For example, 12.5 formats
             ' as "12.50", giving 50.
             DeciPart = Val(Microsoft.VisualBasic.Right(Format(Val(pValue), ".00"), 2))
@@ -112,7 +114,7 @@ Public Class Functions
             ElseIf Result <> "" And DeciWords = "" Then
                 FinalWords = Result + " Only"
             ElseIf Result = "" And DeciWords <> "" Then
-
+                FinalWords = "Paise" + DeciWords + " Only"
             Else
                 FinalWords = ""
             End If

@@ -90,6 +90,8 @@ Err_LoadMSFlexGridViewSettings:
         Else
             txtEdit.Text = "True"
         End If
+        ' Save reads the grid cell, so the toggle is written back to it.
+        grdSettings.TextMatrix(grdSettings.Row, 3) = txtEdit.Text
     End Sub
 
     Private Sub txtEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtEdit.KeyDown
@@ -121,9 +123,10 @@ Err_LoadMSFlexGridViewSettings:
                 End If
             End If
             ' Every key writes the text box back to column 3, which is the only column Save reads
-            ' for visibility.
+            ' for visibility. The key itself is not typed into the box.
             grdSettings.TextMatrix(grdSettings.Row, 3) = txtEdit.Text
             txtEdit.SelectAll()
+            e.SuppressKeyPress = True
             ' Enter moves to the next row. On the last row it hides the editor and moves focus to
             ' Save.
             If e.KeyCode = Keys.Enter Then              'SPR707

@@ -471,8 +471,9 @@ Public Class PrintPreview
                 FirstTime = False
 
                 ' This check runs after a row is drawn, so the last row on a page may reach past
-                ' the limit.
-                If pY >= PageHeight - (BottomMargin + TopMargin) Then
+                ' the limit. The grid's last row ends no page here: its page is finished, with the
+                ' footer, after the loop.
+                If pY >= PageHeight - (BottomMargin + TopMargin) And y < NewDataGrid.Rows.Count - 1 Then
                     PageItem = PageItem + 1
                     If PageItem > PageTo Then
                         PageItem = PageItem - 1
@@ -487,7 +488,8 @@ Public Class PrintPreview
                     End If
                     FirstTime = True
                     If PrintingMode = Print_Mode.Printer Then
-                        If pPageNoFrom <= PageItem And pPageNoTo >= PageItem Then
+                        ' The page just finished is PageItem - 1.
+                        If pPageNoFrom <= PageItem - 1 And pPageNoTo >= PageItem - 1 Then
                             Document.Image = img
                             PrintImage()
                         End If
@@ -654,7 +656,8 @@ Public Class PrintPreview
                     If pHeading = True Then
                         pMatter = NewDataGrid.Columns(i).HeaderText
                     Else
-                        pMatter = NewDataGrid(i, pRow).Value
+                        ' An empty database value prints as blank text.
+                        pMatter = NewDataGrid(i, pRow).Value & ""
                     End If
 
                     pWidth = NewDataGrid.Columns(i).Width  'column width
@@ -695,6 +698,7 @@ Public Class PrintPreview
                     End If
 
                     pDrawImage.DrawString(pMatter, pFont, Brushes.Black, New RectangleF(pPosX, pPosY, pLayoutWidth, pLayoutHeight), MyFormat)
+                    pFont.Dispose()
                     pCurrentX = pCurrentX + pWidth
 
                 End If

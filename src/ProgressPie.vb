@@ -138,12 +138,13 @@ Public Class ProgressPie
         ' An empty pie gets a semi-transparent background with alpha 155; otherwise the background
         ' is opaque.
         If val = 0 Then
-            theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(155, highColor.R / 2, highColor.G / 2, bglowColor.B / 2), Color.FromArgb(155, bglowColor.R / 3, bglowColor.G / 3, bglowColor.B / 3), 90.0F, True)
+            theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(155, highColor.R / 2, highColor.G / 2, highColor.B / 2), Color.FromArgb(155, bglowColor.R / 3, bglowColor.G / 3, bglowColor.B / 3), 90.0F, True)
         Else
             theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(highColor.R / 2, highColor.G / 2, highColor.B / 2), Color.FromArgb(bglowColor.R / 3, bglowColor.G / 3, bglowColor.B / 3), 90.0F, True)
         End If
-        ' Arc opacity grows with progress: 50 of 100 gives alpha 128.
-        theArcBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb((val / max) * 255, highColor), Color.FromArgb((val / max) * 255, Color.FromArgb(midColor.R / 2, midColor.G / 2, midColor.B / 2)), 90.0F, True)
+        ' Arc opacity grows with progress: 50 of 100 gives alpha 128. A Maximum of 0 leaves the
+        ' value 0, and so the arc transparent.
+        theArcBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(If(max = 0, 0, val / max) * 255, highColor), Color.FromArgb(If(max = 0, 0, val / max) * 255, Color.FromArgb(midColor.R / 2, midColor.G / 2, midColor.B / 2)), 90.0F, True)
 
         pe.Graphics.FillPie(theBackgroundBrush, theOuterRectangle, -90.0F, 360.0F)
         If theAngle > 0 Then
@@ -154,11 +155,14 @@ Public Class ProgressPie
         If theAngle > 0 Then
             ' A full pie is drawn without the outline.
             If val < max Then
-                pe.Graphics.DrawPie(New Pen(outlineColor), theOuterRectangle, -90 + origin, theAngle)
+                Using theOutlinePen As New Pen(outlineColor)
+                    pe.Graphics.DrawPie(theOutlinePen, theOuterRectangle, -90 + origin, theAngle)
+                End Using
             End If
             
         End If
-
+        theArcBrush.Dispose()
+        theBackgroundBrush.Dispose()
 
     End Sub
 

@@ -177,8 +177,9 @@ L0:
     Public Function GetValue(ByVal lngrootkey As RegistryPossibleRoots, ByVal KeyName As String, ByVal ValueName As String) As String
         On Error GoTo L0
         '
+        ' A missing key reads as an empty value; reading creates nothing.
         If DoesKeyExist(lngrootkey, KeyName) = False Then
-            CreateKey(lngrootkey, KeyName)
+            Return ""
         End If
         '
         Dim objKey As Microsoft.Win32.RegistryKey = GetRegKey(lngrootkey)

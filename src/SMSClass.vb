@@ -165,9 +165,9 @@ out:
                     End If
                 Loop Until InStr(Buffer, "OK")
 
-                ' Takes the three characters after the first comma and appends "%". With no comma,
-                ' the reply's first three characters are used.
-                BatteryLevel = Mid(Buffer, InStr(Buffer, ",") + 1, 3) + "%"
+                ' Takes the number after the first comma, the charge level of "+CBC: <bcs>,<bcl>,..",
+                ' and appends "%".
+                BatteryLevel = Val(Mid(Buffer, InStr(Buffer, ",") + 1)) & "%"
 
             End If
         End With
@@ -328,10 +328,11 @@ out:
                 End If
 
 
-                TPLengthhex = hex2(PortNo)
+                ' The relative validity period: AA keeps the message four days.
+                TPLengthhex = "AA"
 
                 ' Fields in order: first octet, message reference 00, address length, address
-                ' type, swapped address, protocol id 00, coding scheme, the hex2(PortNo) value,
+                ' type, swapped address, protocol id 00, coding scheme, the validity period,
                 ' the user data length and the user data.
                 pdu = TypeCode & "00" & RecLengthhex & RecTypeCode & RecipientNo & "00" & DCScheme & TPLengthhex & TPLength & Message
                 ' AT+CMGS expects the length in octets without the SMSC part, so it is measured

@@ -10,8 +10,11 @@ Public Class ControlsTests
         Return control
     End Function
 
-    Private Shared Function NewGrid(ByVal exempt As String, ByVal numeric As String) As DALRERIXGrid
-        Dim grid As New DALRERIXGrid With {.Width = 450, .Height = 300, .ExcemptColumns = exempt, .NumericColumns = numeric}
+    ''' <summary>Without lists, the exempt and numeric columns are never assigned.</summary>
+    Private Shared Function NewGrid(Optional ByVal exempt As String = Nothing, Optional ByVal numeric As String = Nothing) As DALRERIXGrid
+        Dim grid As New DALRERIXGrid With {.Width = 450, .Height = 300}
+        If exempt IsNot Nothing Then grid.ExcemptColumns = exempt
+        If numeric IsNot Nothing Then grid.NumericColumns = numeric
         grid.AddColumn("Code", 60, DataGridViewContentAlignment.MiddleLeft)
         grid.AddColumn("Item", 150, DataGridViewContentAlignment.MiddleLeft)
         grid.AddColumn("Amount", 90, DataGridViewContentAlignment.MiddleRight)
@@ -24,8 +27,10 @@ Public Class ControlsTests
 
     <Fact>
     Public Sub GridAddsColumnsAndRowsAndSetsCells()
-        Dim grid As DALRERIXGrid = NewGrid("", "")
+        Dim grid As DALRERIXGrid = NewGrid()
         Assert.Equal(New String() {"a", "b", "c"}, {grid.GetColumnsValues(0, 0), grid.GetColumnsValues(0, 1), grid.GetColumnsValues(0, 2)})
+        grid.SetCellBold(0, 1)
+        Assert.True(Dialogs.Find(Of DataGridView)(grid, "DataGrid").Rows(0).Cells(1).Style.Font.Bold)
         grid.AddRows("$d$e$f$")
         Assert.Equal("f", grid.GetColumnsValues(1, 2))
         grid.SetColumnsValues(1, 1, "changed")
@@ -33,6 +38,8 @@ Public Class ControlsTests
         grid.GridBackColor = Color.Bisque
         Assert.Equal(Color.Bisque, grid.GridBackColor)
         grid.ClearRows = True
+        ' The edit box is still shown; what is typed now has no cell to go to.
+        Dialogs.Find(Of DALRERIXTextbox)(grid, "EditBox").Text = "lost"
         grid.AddRows("x$y$z")
         Assert.Equal("x", grid.GetColumnsValues(0, 0))
     End Sub
@@ -121,6 +128,7 @@ Public Class ControlsTests
         Assert.Equal("05/04" & thisYear, box.SetDate("0504", fromDate, toDate, DALRERIXTextbox.Date_Mode.Current_Date))
         Assert.Equal("12/11/2024", box.SetDate("12/11/2024", fromDate, toDate, DALRERIXTextbox.Date_Mode.Current_Date))
         Assert.Equal("01/04/2023", box.SetDate("31/04/2023", fromDate, toDate, DALRERIXTextbox.Date_Mode.Current_Date))
+        Assert.Equal("12/11/2024", box.SetDate("12/11/24", fromDate, toDate, DALRERIXTextbox.Date_Mode.Current_Date))
 
         ' With validation on, the year comes from the financial year and the date stays in range.
         box.DateValidation = True
@@ -144,6 +152,12 @@ Public Class ControlsTests
             ' The wedge fills the right half, from twelve o'clock clockwise.
             Assert.NotEqual(picture.GetPixel(75, 50).ToArgb(), picture.GetPixel(25, 50).ToArgb())
             Assert.Equal(Color.White.ToArgb(), picture.GetPixel(1, 1).ToArgb())
+        End Using
+        ' A Maximum of 0 draws an empty pie.
+        pie.Maximum = 0
+        Using picture As New Bitmap(100, 100)
+            pie.DrawToBitmap(picture, New Rectangle(0, 0, 100, 100))
+            Assert.NotEqual(Color.White.ToArgb(), picture.GetPixel(50, 50).ToArgb())
         End Using
     End Sub
 End Class

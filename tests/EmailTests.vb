@@ -68,6 +68,23 @@ Public Class EmailTests
     End Sub
 
     <Fact>
+    Public Sub FirstUseCreatesTheDatabaseAndNumbersMailsPastNine()
+        Dim db As New ADODB.Connection
+        db.Open("DRIVER={MySQL ODBC 5.1 Driver};SERVER=localhost;UID=velberel;PWD=velberel;port=3306")
+        db.Execute("DROP DATABASE IF EXISTS mail")
+        db.Close()
+        Dim mail As Email = Nothing
+        Assert.Empty(Dialogs.Run(Sub() mail = Manager()))
+        For i As Integer = 1 To 11
+            mail.AddToMail("ravi@example.com", "Mail " & i, "Body", "")
+        Next
+        Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) "ravi@example.com|Mail " & i), Outbox())
+        Dim grid = Dialogs.Find(Of DataGridView)(mail, "grdMail")
+        Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), From row As DataGridViewRow In grid.Rows Where Not row.IsNewRow Select CStr(row.Cells(0).Value))
+        mail.Close()
+    End Sub
+
+    <Fact>
     Public Sub AddToMailRefusesRecipientWithoutAt()
         Dim mail As Email = Manager()
         Dim texts = Dialogs.Run(Sub() mail.AddToMail("nobody", "Subject", "Body", ""))

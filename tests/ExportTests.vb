@@ -52,4 +52,22 @@ Public Class ExportTests
         Assert.Contains(lines, Function(l) l.Trim() = "<AMOUNT>250.00</AMOUNT>" AndAlso l.StartsWith("    "))
         Assert.DoesNotContain(lines, Function(l) l.Contains("Unended"))
     End Sub
+
+    <Fact>
+    Public Sub ExportsEscapeNamesAndNarrations()
+        Const Name As String = "Shah & ""Sons"" <HUF>"
+        For Each tally As Object In {New ExportTally, New ExportTallyBackup}
+            Dim path As String = IO.Path.GetTempFileName()
+            tally.CreatXMLFile(path)
+            tally.ExportGroup(Name, Name)
+            tally.ExportLedger(Name, Name)
+            tally.ExportTransaction(7, New Date(2024, 5, 7), Name, Name, Name, Name.PadRight(50) & "1".PadLeft(20) & ",", 0)
+            tally.FinishXMLFile()
+            ' Every name, parent, voucher type, party, narration and entry ledger reads back whole.
+            Dim document = Xml.Linq.XDocument.Load(path)
+            Dim texts = From e In document.Descendants() Where {"NAME", "PARENT", "VOUCHERTYPENAME", "PARTYLEDGERNAME", "NARRATION", "LEDGERNAME"}.Contains(e.Name.LocalName) Select e.Value
+            Dim attributes = From a In document.Descendants().Attributes() Where {"NAME", "RESERVEDNAME", "VCHTYPE"}.Contains(a.Name.LocalName) Select a.Value
+            Assert.Equal(Enumerable.Repeat(Name, 13), texts.Concat(attributes))
+        Next
+    End Sub
 End Class

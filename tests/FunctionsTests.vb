@@ -7,6 +7,9 @@ Public Class FunctionsTests
         Assert.Equal("Twelve Crore Thirty Four Lakh Fifty Six Thousand Seven Hundred And Eighty Nine Only", fun.ConvertWords(123456789))
         Assert.Equal("Two Thousand And Ten Only", fun.ConvertWords(2010))
         Assert.Equal("", fun.ConvertWords(0))
+        Assert.Equal("Paise Fifty Only", fun.ConvertWords(0.5))
+        ' Paise that round up to a rupee carry into the rupees.
+        Assert.Equal("Thirteen Only", fun.ConvertWords(12.999))
     End Sub
 
     <Fact>

@@ -41,6 +41,14 @@ Public Class GridOptionsTests
         options.Show()
         Dialogs.Find(Of Button)(options, "btnReset").PerformClick()
         Assert.Equal("", fun.ReadINI("DataGrid", "Customers", Declaration.GridFilePath))
+
+        ' One dialog, loaded and saved twice, stores each column once.
+        options = New DataGridOptions
+        For pass As Integer = 1 To 2
+            options.LoadDataGridViewSettings(NewGrid(), "Twice")
+            Dialogs.Run(Sub() options.ShowDialog(), Sub(form) Dialogs.Find(Of Button)(form, "btnSave").PerformClick())
+        Next
+        Assert.Equal("(0,60,True)#$%(1,150,True)#$%(2,90,True)", fun.ReadINI("DataGrid", "Twice", Declaration.GridFilePath))
     End Sub
 
     <Fact>
@@ -94,9 +102,14 @@ Public Class GridOptionsTests
         Dialogs.Raise(edit, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Dialogs.Raise(edit, "OnKeyDown", New KeyEventArgs(Keys.Delete))
         Assert.Equal("False", list.TextMatrix(3, 3))
+        ' A double-click flips the box and the grid.
         Dialogs.Raise(edit, "OnDoubleClick", EventArgs.Empty)
         Assert.Equal("True", edit.Text)
+        Assert.Equal("True", list.TextMatrix(3, 3))
+        Dialogs.Raise(edit, "OnDoubleClick", EventArgs.Empty)
+        Assert.Equal("False", list.TextMatrix(3, 3))
         ' Other keys flip what the grid holds, not what the box shows.
+        edit.Text = "True"
         Dialogs.Raise(edit, "OnKeyDown", New KeyEventArgs(Keys.A))
         Assert.Equal("True", list.TextMatrix(3, 3))
         Dialogs.Raise(edit, "OnKeyDown", New KeyEventArgs(Keys.Enter))
@@ -128,6 +141,14 @@ Public Class GridOptionsTests
         Assert.Equal(New Integer() {2, 3}, {list.Row, list.Col})
         Assert.Equal(list.TextMatrix(2, 3), edit.Text)
         Assert.True(edit.Visible)
+        ' Typed keys: T sets True, and Enter keeps it and moves on.
+        options.Activate()
+        edit.Focus()
+        SendKeys.SendWait("t")
+        SendKeys.SendWait("{ENTER}")
+        Dialogs.Pump(1000, Function() list.Row = 3)
+        Assert.Equal(3, list.Row)
+        Assert.Equal("True", list.TextMatrix(2, 3))
         options.Close()
     End Sub
 

@@ -20,8 +20,8 @@ Public Class PrintPreviewTests
 
     ' Fields: 1 title, 3 printer, 5 orientation, 6 height and 7 width in inches, 8 to 11 margins,
     ' 13 page numbers, 16 shrink to fit, 17 and 18 the pages.
-    Private Shared Function Settings(ByVal orientation As String, ByVal height As String, ByVal shrink As Boolean, ByVal pageTo As String) As String
-        Return ",Customers,,PDF,," & orientation & "," & height & ",8,0.5,0.5,0.2,0.2,True,False,False,," & shrink & ",1," & pageTo & ",1,"
+    Private Shared Function Settings(ByVal orientation As String, ByVal height As String, ByVal shrink As Boolean, ByVal pageTo As String, Optional ByVal pageFrom As String = "1") As String
+        Return ",Customers,,PDF,," & orientation & "," & height & ",8,0.5,0.5,0.2,0.2,True,False,False,," & shrink & "," & pageFrom & "," & pageTo & ",1,"
     End Function
 
     Private Shared Function Preview(ByVal grid As DataGridView, ByVal settings As String) As PrintPreview
@@ -87,6 +87,20 @@ Public Class PrintPreviewTests
     End Sub
 
     <Fact>
+    Public Sub PreviewOfOneRowFillingThePageWithAnEmptyValue()
+        Dim grid As DataGridView = NewGrid(1, {100, 150})
+        grid.AllowUserToAddRows = False
+        grid.Rows(0).Height = 400
+        grid(1, 0).Value = DBNull.Value
+        Dim form As PrintPreview = Preview(grid, Settings("Portrait", "4", False, "END"))
+        Assert.DoesNotContain(Shown(form), Function(text) text.Contains("PrintRow"))
+        ' The row ends the grid, so its page, footer included, is stored once.
+        Dialogs.Raise(Dialogs.Find(Of PictureBox)(form, "picLastPage"), "OnClick", EventArgs.Empty)
+        Assert.Equal("1", Dialogs.Find(Of TextBox)(form, "txtPageNo").Text)
+        form.Close()
+    End Sub
+
+    <Fact>
     Public Sub ShrinkToFitAndLandscapeResizeThePage()
         ' Columns of 1000 and margins of 100 on a page 800 wide: the page grows by 37.5%.
         Dim form As PrintPreview = Preview(NewGrid(3, {500, 500}), Settings("Portrait", "11.69", True, "END"))
@@ -111,7 +125,8 @@ Public Class PrintPreviewTests
     <Fact>
     Public Sub PrinterModeSendsThePagesAndCloses()
         Dim before As Integer = PdfCount()
-        Dim form As PrintPreview = Preview(NewGrid(60, {100, 150}), Settings("Portrait", "4", False, "1"))
+        ' Page 2 alone.
+        Dim form As PrintPreview = Preview(NewGrid(60, {100, 150}), Settings("Portrait", "4", False, "2", "2"))
         form.PrintMode = PrintPreview.Print_Mode.Printer
         Dim texts = Dialogs.Run(Sub()
                                     form.Show()
@@ -120,6 +135,7 @@ Public Class PrintPreviewTests
         Assert.True(form.IsDisposed)
         Assert.DoesNotContain(texts, Function(text) text.Contains("PrintImage") Or text.Contains("picPrint_Click"))
         Dialogs.Pump(20000, Function() PdfCount() > before)
+        Dialogs.Pump(3000)
         Assert.Equal(before + 1, PdfCount())
     End Sub
 End Class

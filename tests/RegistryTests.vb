@@ -13,6 +13,9 @@ Public Class RegistryTests
         Assert.Equal("Pune", reg.GetValue(Root.HKEY_CURRENT_USER, Key, "City"))
         Assert.True(reg.DeleteValue(Root.HKEY_CURRENT_USER, Key, "City"))
         Assert.Equal("", reg.GetValue(Root.HKEY_CURRENT_USER, Key, "City"))
+        ' Reading a missing key gives an empty value and creates no key.
+        Assert.Equal("", reg.GetValue(Root.HKEY_CURRENT_USER, "VelbeRelTests\Missing", "City"))
+        Assert.False(reg.DoesKeyExist(Root.HKEY_CURRENT_USER, "VelbeRelTests\Missing"))
         ' Setting a value needs the key; a missing key gives False.
         Assert.False(reg.CreateValue(Root.HKEY_CURRENT_USER, "VelbeRelTests\Missing", "City", "Pune"))
         Assert.True(reg.DeleteKey(Root.HKEY_CURRENT_USER, "VelbeRelTests", True))

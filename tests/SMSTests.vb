@@ -50,8 +50,9 @@ Public Class SMSTests
         Assert.Equal(before + 1, pdus.Length)
         Dim pdu As String = pdus.Last()
         Dim packed As String = sms.ConvToHex(Text)
-        ' Centre, SMS-SUBMIT, the 12-digit recipient as type 91, then the length and the packed text.
-        Assert.Equal("0791" & "198954800660" & "31" & "00" & "0C" & "91" & "198967452301" & "00" & "00" & "05" & "19" & packed, pdu)
+        ' Centre, SMS-SUBMIT, the 12-digit recipient as type 91, the validity period of four days,
+        ' then the length and the packed text.
+        Assert.Equal("0791" & "198954800660" & "31" & "00" & "0C" & "91" & "198967452301" & "00" & "00" & "AA" & "19" & packed, pdu)
         Assert.Equal(Text, Unpack(packed, Text.Length))
         ' An odd-length number: its length counts the digits, not the F that pads the swapped form.
         Assert.True(sms.SendSMS("09443012345", "Stock low: rice"))

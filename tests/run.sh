@@ -12,14 +12,13 @@ for p in src/VelbeRel.vbproj stubs/GsmModem/GsmModem.vbproj tests/Tests.vbproj e
   dotnet build "$p" -nologo -v q -clp:ErrorsOnly
 done
 
-# MariaDB, with the test login and the mail schema loaded once.
+# MariaDB, with the test login; the mail manager creates its database on first use.
 if ! mysqladmin ping --silent >/dev/null 2>&1; then
   mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
   (mysqld_safe >$run/mysqld.log 2>&1 &)
   for i in $(seq 60); do mysqladmin ping --silent >/dev/null 2>&1 && break; sleep 1; done
 fi
-mysql -e "CREATE USER IF NOT EXISTS 'velberel'@'%' IDENTIFIED BY 'velberel'; GRANT ALL ON *.* TO 'velberel'@'%'"
-mysql -e "USE mail" 2>/dev/null || mysql < src/mail.sql
+mysql -e "CREATE USER IF NOT EXISTS 'velberel'@'%' IDENTIFIED BY 'velberel'; GRANT ALL ON *.* TO 'velberel'@'%' WITH GRANT OPTION"
 
 # SMTP server printing each message it receives.
 if ! (echo >/dev/tcp/127.0.0.1/2525) 2>/dev/null; then
