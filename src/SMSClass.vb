@@ -23,7 +23,7 @@ Public Class SMSClass
                 Buffer = ""
                 DeviceType = ""
                 WaitCnt = 0
-                .Output = "AT" + Chr(13) + Chr(10)
+                .Output = "AT" + vbCrLf
                 ' The query below is sent only after a bare AT has been answered with OK.
                 Do
                     WaitCnt = WaitCnt + 1
@@ -41,7 +41,7 @@ Public Class SMSClass
                 Buffer = ""
                 DeviceType = ""
                 WaitCnt = 0
-                .Output = "ATI" + Chr(13) + Chr(10)
+                .Output = "ATI" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -65,7 +65,7 @@ out:
                 Manufacturer = ""
                 WaitCnt = 0
 
-                .Output = "AT" + Chr(13) + Chr(10)
+                .Output = "AT" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -80,7 +80,7 @@ out:
                 Buffer = ""
                 WaitCnt = 0
 
-                .Output = "AT+CGMI" + Chr(13) + Chr(10)
+                .Output = "AT+CGMI" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -101,7 +101,7 @@ out:
                 Buffer = ""
                 ServiceProvider = ""
                 WaitCnt = 0
-                .Output = "AT" + Chr(13) + Chr(10)
+                .Output = "AT" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -116,7 +116,7 @@ out:
                 Buffer = ""
                 WaitCnt = 0
 
-                .Output = "AT+COPS?" + Chr(13) + Chr(10)
+                .Output = "AT+COPS?" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -139,7 +139,7 @@ out:
 
                 BatteryLevel = "NA"
                 WaitCnt = 0
-                .Output = "AT" + Chr(13) + Chr(10)
+                .Output = "AT" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -154,7 +154,7 @@ out:
                 Buffer = ""
                 WaitCnt = 0
 
-                .Output = "AT+CBC" + Chr(13) + Chr(10)
+                .Output = "AT+CBC" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -179,7 +179,7 @@ out:
                 Buffer = ""
                 SMSCentreNumber = ""
                 WaitCnt = 0
-                .Output = "AT" + Chr(13) + Chr(10)
+                .Output = "AT" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -193,7 +193,7 @@ out:
 
                 Buffer = ""
                 WaitCnt = 0
-                .Output = "AT+CSCA?" + Chr(13) + Chr(10)
+                .Output = "AT+CSCA?" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -215,7 +215,7 @@ out:
                 Buffer = ""
                 SignalStrength = ""
                 WaitCnt = 0
-                .Output = "AT" + Chr(13) + Chr(10)
+                .Output = "AT" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -229,7 +229,7 @@ out:
 
                 Buffer = ""
                 WaitCnt = 0
-                .Output = "AT+CSQ" + Chr(13) + Chr(10)
+                .Output = "AT+CSQ" + vbCrLf
                 Do
                     WaitCnt = WaitCnt + 1
                     System.Windows.Forms.Application.DoEvents()
@@ -301,10 +301,10 @@ out:
                 ' requested.
                 Dim TypeCode As String = "31"
                 Dim RecTypeCode As String
-                Dim smsclength As Integer
+                Dim TPDULength As Integer
                 Dim DCScheme As String = "00"
                 Dim TPLength As String
-                Dim TPLengthhex As String
+                Dim ValidityPeriod As String
                 Dim pdu As String
                 Dim SMSCpdu As String
                 ' Numbers shorter than 12 characters get type 81 (unknown); 12 or more get 91
@@ -329,20 +329,20 @@ out:
 
 
                 ' The relative validity period: AA keeps the message four days.
-                TPLengthhex = "AA"
+                ValidityPeriod = "AA"
 
                 ' Fields in order: first octet, message reference 00, address length, address
                 ' type, swapped address, protocol id 00, coding scheme, the validity period,
                 ' the user data length and the user data.
-                pdu = TypeCode & "00" & RecLengthhex & RecTypeCode & RecipientNo & "00" & DCScheme & TPLengthhex & TPLength & Message
+                pdu = TypeCode & "00" & RecLengthhex & RecTypeCode & RecipientNo & "00" & DCScheme & ValidityPeriod & TPLength & Message
                 ' AT+CMGS expects the length in octets without the SMSC part, so it is measured
                 ' before "0791" and the centre number are prepended.
-                smsclength = Len(pdu) / 2
+                TPDULength = Len(pdu) / 2
 
                 ' "07" declares seven SMSC octets: the type byte 91 plus six octets of swapped
                 ' digits, which fits a 12-digit centre number.
                 SMSCpdu = "0791" & SMSCpdu & pdu
-                If SMSPush(smsclength, SMSCpdu) = True Then
+                If SMSPush(TPDULength, SMSCpdu) = True Then
                     SendSMS = True
                 Else
                     SendSMS = False
@@ -358,8 +358,8 @@ out:
             ' Skips the first six characters of the reply, then cuts at the first line feed (or
             ' carriage return if there is none). The cut keeps that end character.
             getDevType = Mid(s, 7)
-            i = InStr(getDevType, Chr(10))
-            If i = 0 Then i = InStr(getDevType, Chr(13))
+            i = InStr(getDevType, vbLf)
+            If i = 0 Then i = InStr(getDevType, vbCr)
             If i > 0 Then
                 getDevType = Mid(getDevType, 1, i)
             End If
@@ -387,8 +387,8 @@ out:
             ' Skips the first ten characters and cuts just before the first carriage return (or
             ' line feed).
             getManufacturer = Mid(s, 11)
-            i = InStr(getManufacturer, Chr(13))
-            If i = 0 Then i = InStr(getManufacturer, Chr(10))
+            i = InStr(getManufacturer, vbCr)
+            If i = 0 Then i = InStr(getManufacturer, vbLf)
             If i > 0 Then
                 getManufacturer = Mid(getManufacturer, 1, i - 1)
             End If
@@ -402,7 +402,7 @@ out:
         tcount = tcount + 1
         Dim reply As String
         WaitCnt = 0
-        ComPort.Output = "AT" + Chr(13) + Chr(10)
+        ComPort.Output = "AT" + vbCrLf
 
         Do
             WaitCnt = WaitCnt + 1
@@ -420,7 +420,7 @@ out:
         reply = ""
         WaitCnt = 0
         ' 0 selects PDU mode, which the hex PDU below requires.
-        ComPort.Output = "AT+CMGF=0" + Chr(13) + Chr(10)
+        ComPort.Output = "AT+CMGF=0" + vbCrLf
         Do
             WaitCnt = WaitCnt + 1
             System.Windows.Forms.Application.DoEvents()
@@ -433,7 +433,7 @@ out:
         Loop Until InStr(reply, "OK")
         reply = ""
         WaitCnt = 0
-        ComPort.Output = "AT+CMGS=" & lnth & Chr(13) & Chr(10)
+        ComPort.Output = "AT+CMGS=" & lnth & vbCrLf
         ' The device answers AT+CMGS with a ">" prompt rather than OK before it accepts the PDU.
         Do
             WaitCnt = WaitCnt + 1
@@ -478,7 +478,7 @@ out:
         Dim i As Integer
         Dim cycle As Integer
 
-        TextLine1 = CType(Text, String)
+        TextLine1 = Text
         CharCount = 8
 
         'Split Text to 160 Hex Characters
@@ -541,7 +541,7 @@ out:
             id = Mid(y, x1, 1) * mult
             x1 = x1 - 1
             mult = mult * 2
-            sum = CDbl(sum) + id
+            sum = sum + id
         End While
 
         Hex1 = hex2(sum)
@@ -629,7 +629,7 @@ out:
         Dim cycle As Integer
         Dim RecCharCount As Integer
 
-        Buffer = CType(Text, String)
+        Buffer = Text
         Text = ""
         RecCharCount = Len(Buffer)
         For cycle = 1 To RecCharCount
@@ -655,23 +655,23 @@ out:
     ''' Swaps each pair of digits and pads an odd last digit with F. Example: "123" becomes "21F3".
     ''' </summary>
     Public Function revnum(ByVal numb) As Object
-        Dim TPLengthhex As String
+        Dim SwappedDigits As String
         Dim cycle As Integer
-        Dim tplengthhex1 As String
-        Dim num1 As String
-        Dim c As String
+        Dim DigitPair As String
+        Dim SecondDigit As String
+        Dim FirstDigit As String
 
         cycle = 1
-        TPLengthhex = ""
+        SwappedDigits = ""
         While cycle <= Len(numb)
-            tplengthhex1 = Mid(numb, cycle, 2)
-            c = Mid(tplengthhex1, 1, 1)
-            num1 = Mid(tplengthhex1, 2, 1)
-            If num1 = "" Then num1 = "F"
-            TPLengthhex = TPLengthhex & num1 & c
+            DigitPair = Mid(numb, cycle, 2)
+            FirstDigit = Mid(DigitPair, 1, 1)
+            SecondDigit = Mid(DigitPair, 2, 1)
+            If SecondDigit = "" Then SecondDigit = "F"
+            SwappedDigits = SwappedDigits & SecondDigit & FirstDigit
             cycle = cycle + 2
         End While
 
-        revnum = TPLengthhex
+        revnum = SwappedDigits
     End Function
 End Class
