@@ -16,7 +16,7 @@ Public Class Functions
         ' Values longer than the 1000-character buffer come back truncated. A whitespace-only
         ' value counts as missing.
         Dim RetVal As New StringBuilder(1000)
-        Dim N As Int32 = GetPrivateProfileString(Section, Key, "", RetVal, 1000, FilePath)
+        GetPrivateProfileString(Section, Key, "", RetVal, 1000, FilePath)
         If Trim(RetVal.ToString()) = "" Then ReadINI = DefaultValue Else ReadINI = RetVal.ToString()
     End Function
 
@@ -27,16 +27,16 @@ Public Class Functions
     ''' </summary>
     Public Function ConvertWords(ByVal pValue As Double) As String
         Dim Count As Object, NNumber As Object
-        Dim OneToNine As Object, TenToNinete As Object, i As Object
-        Dim I_ONE_TO_NINE() As String, I_TEN_TO_NINETEEN() As String, I_TENS() As String, I_TWENTY_TO_NINETY() As String
-        Dim atens As Object, atens19 As Object, aones As Object, aname As Object, aunits As Object
+        Dim i As Object
+        Dim I_ONE_TO_NINE() As String, I_TEN_TO_NINETEEN() As String, I_CRORE_TO_HUNDRED() As String, I_TWENTY_TO_NINETY() As String
+        Dim atens As Object, ateens As Object, aones As Object
         Dim Result As Object, IntegerPart As Object, DeciPart As Object, DeciWords As Object, FinalWords As Object
 
 
         Try
             ' The trailing comma yields a fifth, empty entry, so the last two-digit group gets no
             ' unit word.
-            I_TENS = Split(" Crore, Lakh, Thousand, Hundred,", ",")
+            I_CRORE_TO_HUNDRED = Split(" Crore, Lakh, Thousand, Hundred,", ",")
             I_TWENTY_TO_NINETY = Split(" Twenty, Thirty, Fourty, Fifty, Sixty, Seventy, Eighty, Ninety", ",")
             ' "Ten" sits here so that any group from 1 to 10 maps to index value minus one.
             I_ONE_TO_NINE = Split(" One, Two, Three, Four, Five, Six, Seven, Eight, Nine, Ten", ",")
@@ -66,26 +66,25 @@ Public Class Functions
                 For Count = 0 To 4
                     If Number(Count) Then
                         atens = ""
-                        aname = ""
-                        atens19 = ""
+                        aones = ""
+                        ateens = ""
                         ' NNumber is the tens part, so 45 gives 40. Dividing by 10 and subtracting
                         ' 2 maps 20 to index 0.
                         NNumber = 10 * Int(Number(Count) / 10)
                         If Number(Count) > 19 And NNumber <> Number(Count) Then
                             atens = I_TWENTY_TO_NINETY(NNumber / 10 - 2)
                             NNumber = Number(Count) - NNumber
-                            aname = I_ONE_TO_NINE(NNumber - 1)
+                            aones = I_ONE_TO_NINE(NNumber - 1)
                         Else
                             If Number(Count) < 11 Then
-                                aname = I_ONE_TO_NINE(Number(Count) - 1)
+                                aones = I_ONE_TO_NINE(Number(Count) - 1)
                             ElseIf Number(Count) > 19 And NNumber = Number(Count) Then
                                 atens = I_TWENTY_TO_NINETY(NNumber / 10 - 2)
                             Else
-                                atens19 = I_TEN_TO_NINETEEN(Number(Count) - 11)
+                                ateens = I_TEN_TO_NINETEEN(Number(Count) - 11)
                             End If
                         End If
-                        aunits = atens + aname + atens19 + I_TENS(Count)
-                        Actual_String(Count) = aunits
+                        Actual_String(Count) = atens + aones + ateens + I_CRORE_TO_HUNDRED(Count)
                     End If
                 Next
                 ' "And" goes before the lowest non-zero group, and only when some higher group is
@@ -222,8 +221,8 @@ Public Class Functions
 
                     sDataSplit = Split(Data(I), ",")
                     Col = Val(sDataSplit(0))
-                    If UCase(sDataSplit(2).ToString()) = "TRUE" Then
-                        pGrid.Columns(Col).Width = Val(sDataSplit(1).ToString())
+                    If UCase(sDataSplit(2)) = "TRUE" Then
+                        pGrid.Columns(Col).Width = Val(sDataSplit(1))
                         pGrid.Columns(Col).Visible = True
                     Else
                         pGrid.Columns(Col).Visible = False
@@ -240,7 +239,7 @@ Public Class Functions
         Dim SystemName As String
         ' Only the first address of the host's list is compared, along with the host name and
         ' "localhost", all trimmed and case-insensitive.
-        Dim sIPAddress As String = CType(IP.AddressList.GetValue(0), IPAddress).ToString()
+        Dim sIPAddress As String = IP.AddressList(0).ToString()
         SystemName = Dns.GetHostName()
         If UCase(Trim(SystemNameOrIPAddress)) = UCase(Trim(sIPAddress)) Or UCase(Trim(SystemNameOrIPAddress)) = UCase(Trim(SystemName)) Or UCase(Trim(SystemNameOrIPAddress)) = "LOCALHOST" Then IsCurrentSystem = True
     End Function
@@ -256,7 +255,7 @@ Public Class Functions
             ' Str turns the culture-aware numeric text into the '.'-decimal form that Val reads.
             TempStr = Str(lValue)
         Else
-            TempStr = lValue.ToString()
+            TempStr = lValue
         End If
         TempStr = Trim(Replace(TempStr, "Dr", ""))
         TempStr = Trim(Replace(TempStr, "Cr", ""))
