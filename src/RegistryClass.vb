@@ -23,19 +23,19 @@ Public Class RegistryClass
     Private Function GetRegKey(ByVal lngRoot As RegistryPossibleRoots) As Microsoft.Win32.RegistryKey
         On Error GoTo L0
         Select lngRoot
-            Case 0
+            Case RegistryPossibleRoots.HKEY_CLASSES_ROOT
                 GetRegKey = Microsoft.Win32.Registry.ClassesRoot
-            Case 1
+            Case RegistryPossibleRoots.HKEY_CURRENT_CONFIG
                 GetRegKey = Microsoft.Win32.Registry.CurrentConfig
-            Case 2
+            Case RegistryPossibleRoots.HKEY_CURRENT_USER
                 GetRegKey = Microsoft.Win32.Registry.CurrentUser
-            Case 3
+            Case RegistryPossibleRoots.HKEY_DYNDATA
                 GetRegKey = Microsoft.Win32.Registry.DynData
-            Case 4
+            Case RegistryPossibleRoots.HKEY_LOCALE_MACHINE
                 GetRegKey = Microsoft.Win32.Registry.LocalMachine
-            Case 5
+            Case RegistryPossibleRoots.HKEY_PERFORMANCE_DATA
                 GetRegKey = Microsoft.Win32.Registry.PerformanceData
-            Case 6
+            Case RegistryPossibleRoots.HKEY_USERS
                 GetRegKey = Microsoft.Win32.Registry.Users
         End Select
         Exit Function
@@ -186,9 +186,7 @@ L0:
         '
         objKey = objKey.OpenSubKey(KeyName)
         '
-        Dim strTemp As String = CStr(objKey.GetValue(ValueName, ""))
-        GetValue = strTemp
-        strTemp = ""
+        GetValue = CStr(objKey.GetValue(ValueName, ""))
         '
         objKey.Close()
         objKey = Nothing
@@ -201,7 +199,6 @@ L0:
         Dim vDescription As String = Err.Description
         On Error Resume Next
         '-----------------------------------------------
-        strTemp = Nothing
         objKey.Close()
         objKey = Nothing
         '
