@@ -102,13 +102,13 @@ Public Class ExportTally
 
         ' Trim drops the leading space Str adds, and the ID keeps its last eight digits: 7 gives
         ' "00000007", and 123456789 gives "23456789".
-        Dim VuncherGUID As String = "dalrerix66bab-e82c-4917-be85-7de49d66bgct-" & Right("00000000" & Trim(Str(VoucherID)), 8)
+        Dim VoucherGUID As String = "dalrerix66bab-e82c-4917-be85-7de49d66bgct-" & Right("00000000" & Trim(Str(VoucherID)), 8)
 
         OutputFile.WriteLine("<REQUESTDATA>")
         OutputFile.WriteLine("<TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
         ' REMOTEID and GUID come only from VoucherID, so every action on one ID carries the same
         ' identifier.
-        OutputFile.WriteLine("<VOUCHER REMOTEID=""" & Trim(VuncherGUID) & """ VCHTYPE=""" & Security.SecurityElement.Escape(Trim(VucherType)) & """ ACTION=""" & TypeOfOperation & """>")
+        OutputFile.WriteLine("<VOUCHER REMOTEID=""" & Trim(VoucherGUID) & """ VCHTYPE=""" & Security.SecurityElement.Escape(Trim(VucherType)) & """ ACTION=""" & TypeOfOperation & """>")
         OutputFile.WriteLine("<ISOPTIONAL>No</ISOPTIONAL>")
         OutputFile.WriteLine("<USEFORGAINLOSS>No</USEFORGAINLOSS>")
         OutputFile.WriteLine("<USEFORCOMPOUND>No</USEFORCOMPOUND>")
@@ -123,7 +123,7 @@ Public Class ExportTally
         OutputFile.WriteLine("<VOUCHERNUMBER>" & Trim(Str(VoucherID)) & "</VOUCHERNUMBER>")
         OutputFile.WriteLine("<PARTYLEDGERNAME>" & Security.SecurityElement.Escape(Trim(PartyLedger)) & "</PARTYLEDGERNAME>")
         OutputFile.WriteLine("<NARRATION>" & Security.SecurityElement.Escape(Trim(Narration)) & "</NARRATION>")
-        OutputFile.WriteLine("<GUID>" & Trim(VuncherGUID) & "</GUID>")
+        OutputFile.WriteLine("<GUID>" & Trim(VoucherGUID) & "</GUID>")
         OutputFile.WriteLine("<ALTERID>" & Trim(Str(VoucherID)) & "</ALTERID>")
 
         ' Entries are fixed width, with the name in the first 50 characters and the amount in the

@@ -88,7 +88,6 @@ Public Class ExportTallyBackup
     End Sub
 
     Public Sub ExportTransaction(ByVal VoucherID As Long, ByVal VoucherDate As Date, ByVal VucherType As String, ByVal PartyLedger As String, ByVal Narration As String, ByVal EntriesCollectionCommaDeliminate As String, ByVal Flag As EntryFlag)
-        Dim tempstr As String
         Dim I As Integer
         ' A Flag outside the three enum values matches no branch and still produces "Create".
         Dim TypeOfOperation As String = "Create"
@@ -106,13 +105,13 @@ Public Class ExportTallyBackup
 
         ' Str puts a leading space before positive numbers, so Trim runs before padding. The ID
         ' keeps only its last eight digits: 42 gives "00000042", and 123456789 gives "23456789".
-        Dim VuncherGUID As String = "dalrerix66bab-e82c-4917-be85-7de49d66bgct-" & Right("00000000" & Trim(Str(VoucherID)), 8)
+        Dim VoucherGUID As String = "dalrerix66bab-e82c-4917-be85-7de49d66bgct-" & Right("00000000" & Trim(Str(VoucherID)), 8)
 
         OutputFile.WriteLine("    <REQUESTDATA>")
         OutputFile.WriteLine("        <TALLYMESSAGE xmlns:UDF=""TallyUDF"">")
         ' REMOTEID and GUID depend on VoucherID alone, so Create, Alter and Delete for one ID
         ' carry the same identifier.
-        OutputFile.WriteLine("            <VOUCHER REMOTEID=""" & Trim(VuncherGUID) & """ VCHTYPE=""" & Security.SecurityElement.Escape(Trim(VucherType)) & """ ACTION=""" & TypeOfOperation & """>")
+        OutputFile.WriteLine("            <VOUCHER REMOTEID=""" & Trim(VoucherGUID) & """ VCHTYPE=""" & Security.SecurityElement.Escape(Trim(VucherType)) & """ ACTION=""" & TypeOfOperation & """>")
         OutputFile.WriteLine("                <ISOPTIONAL>No</ISOPTIONAL>")
         OutputFile.WriteLine("                <USEFORGAINLOSS>No</USEFORGAINLOSS>")
         OutputFile.WriteLine("                <USEFORCOMPOUND>No</USEFORCOMPOUND>")
@@ -130,7 +129,7 @@ Public Class ExportTallyBackup
         OutputFile.WriteLine("                <VOUCHERNUMBER>" & Trim(Str(VoucherID)) & "</VOUCHERNUMBER>")
         OutputFile.WriteLine("                <PARTYLEDGERNAME>" & Security.SecurityElement.Escape(Trim(PartyLedger)) & "</PARTYLEDGERNAME>")
         OutputFile.WriteLine("                <NARRATION>" & Security.SecurityElement.Escape(Trim(Narration)) & "</NARRATION>")
-        OutputFile.WriteLine("                <GUID>" & Trim(VuncherGUID) & "</GUID>")
+        OutputFile.WriteLine("                <GUID>" & Trim(VoucherGUID) & "</GUID>")
         OutputFile.WriteLine("                <ALTERID>" & Trim(Str(VoucherID)) & "</ALTERID>")
 
         ' Each entry is fixed width, with the ledger name in the first 50 characters and the
@@ -140,7 +139,6 @@ Public Class ExportTallyBackup
         ' "A,B," writes A and B, text after the final comma is never written, and an empty string
         ' writes nothing.
         For I = 0 To UBound(AllEntries) - 1
-            tempstr = AllEntries(I)
 
             OutputFile.WriteLine("                <ALLLEDGERENTRIES.LIST>")
             OutputFile.WriteLine("                    <REMOVEZEROENTRIES>No</REMOVEZEROENTRIES>")
