@@ -52,7 +52,7 @@
     Dim _ColumnFormat() As String
     Dim _DataCollection() As String
     Dim _ExemptColumn() As String = {}
-    Dim _NumeriColumn() As String = {}
+    Dim _NumericColumn() As String = {}
 
     Dim _ColArray() As String
     Dim _LastCols As Integer
@@ -61,7 +61,7 @@
     Dim _Cols As Integer
     Dim _Rows As Integer
     Dim _ColumnHeaderText As String
-    Dim _EditColumns As String
+    Dim _ExcemptColumns As String
     Dim _ColumnAlignment As String
     Dim _NumericColumns As String
 
@@ -246,13 +246,13 @@ Public Property CellBorderStyle() As CellBorderType
     <System.ComponentModel.Description("Define non editable columns if editable, example '2$5$6' ")> _
     Public Property ExcemptColumns() As String
         Get
-            Return _EditColumns
+            Return _ExcemptColumns
         End Get
         Set(ByVal Value As String)
             ' The list is split with the separator current at assignment time, so SeparatorText
             ' must be set first.
-            _EditColumns = Value
-            DefineExcemptColumns(_EditColumns)
+            _ExcemptColumns = Value
+            DefineExcemptColumns(_ExcemptColumns)
         End Set
     End Property
     <System.ComponentModel.Description("Define numeric column for calculation purpose, example '2$5$6' ")> _
@@ -346,7 +346,7 @@ Public Sub CellForeColor(ByVal pRow As Integer, ByVal pCol As Integer, ByVal pVa
                 pText = Strings.Left(pText, Len(pText) - 1)
             End If
         End If
-        _NumeriColumn = Split(pText, _SeparatorText)
+        _NumericColumn = Split(pText, _SeparatorText)
     End Sub
     <System.ComponentModel.Description("Set value to the entire specified row. The column data separate by separator property")> _
     Public Sub AddRows(ByVal DataCollection As String)
@@ -500,9 +500,9 @@ skipexemptcolcheck:
     ''' </summary>
     Private Function isNumericCol(ByVal pCol As Integer) As Boolean
         Dim i As Integer
-        For i = 0 To _NumeriColumn.Length - 1
-            If Trim(_NumeriColumn(i)) <> "" Then
-                If Val(_NumeriColumn(i)) = pCol Then
+        For i = 0 To _NumericColumn.Length - 1
+            If Trim(_NumericColumn(i)) <> "" Then
+                If Val(_NumericColumn(i)) = pCol Then
                     isNumericCol = True
                     GoTo skipnumericcolcheck
                 End If

@@ -197,7 +197,6 @@ Public Class DALRERIXTextbox
         YesText = pYesText
         NoText = pNoText
         DateMode = pDateMode
-        pInputType = pInputType
         FromDate = pFromDate
         ToDate = pToDate
         NumberFormat = pNumberFormat
@@ -208,7 +207,7 @@ Public Class DALRERIXTextbox
         OnFocusSelectAll = pOnFocusSelectAll
 
         ' Trims only the default. A format set later through NumberFormat is kept as given, and
-        ' Text1Validate and Leave trim it again before testing for empty.
+        ' ValidateInput and Leave trim it again before testing for empty.
         pNumberFormat = Trim(pNumberFormat)
     End Sub
 
@@ -224,14 +223,14 @@ Public Class DALRERIXTextbox
     End Sub
 
     ''' <summary>
-    ''' Enter reformats the text first and then moves on by sending Tab. Text1Validate always
+    ''' Enter reformats the text first and then moves on by sending Tab. ValidateInput always
     ''' returns True, so the move depends only on AllowEnterKey.
     ''' </summary>
     Private Sub DALRERIXTextbox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' The Yes/No flip on key release works from the text shown before the key.
         pLastText = Me.Text
         If e.KeyCode = Keys.Enter Then
-            If Text1Validate() Then
+            If ValidateInput() Then
                 If pAllowEnterKey Then
                     SendKeys.Send("{Tab}")
                 End If
@@ -240,7 +239,7 @@ Public Class DALRERIXTextbox
     End Sub
 
     Private Sub DALRERIXTextbox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        If Asc(e.KeyChar) = 8 Then
+        If Asc(e.KeyChar) = Keys.Back Then
             ' Right after focus the caret is at 0 and the whole text may be selected. Swallowing
             ' this first Backspace keeps it from deleting that selection.
             If fblnCursorEnter And Me.SelectionStart = 0 Then
@@ -258,10 +257,10 @@ Public Class DALRERIXTextbox
                 ' And binds tighter than Or, so digits, Backspace (8), minus (45) and point (46)
                 ' pass and every other key is dropped. A minus or a point may be typed anywhere
                 ' and more than once.
-                If Asc(e.KeyChar) >= 48 And Asc(e.KeyChar) <= 57 Or Asc(e.KeyChar) = 8 Or Asc(e.KeyChar) = 45 Or Asc(e.KeyChar) = 46 Then e.Handled = False Else e.Handled = True
+                If Asc(e.KeyChar) >= 48 And Asc(e.KeyChar) <= 57 Or Asc(e.KeyChar) = Keys.Back Or Asc(e.KeyChar) = 45 Or Asc(e.KeyChar) = 46 Then e.Handled = False Else e.Handled = True
             ElseIf pInputType = Input_Type.Positive_Number Then
                 ' Same as above, but without the minus sign.
-                If Asc(e.KeyChar) >= 48 And Asc(e.KeyChar) <= 57 Or Asc(e.KeyChar) = 8 Or Asc(e.KeyChar) = 46 Then e.Handled = False Else e.Handled = True
+                If Asc(e.KeyChar) >= 48 And Asc(e.KeyChar) <= 57 Or Asc(e.KeyChar) = Keys.Back Or Asc(e.KeyChar) = 46 Then e.Handled = False Else e.Handled = True
             ElseIf pInputType = Input_Type.First_Capital Then
                 ' A lowercase letter (97 to 122) typed first is swallowed and resent 32 lower as
                 ' its capital, so "a" (97) becomes "A" (65). The resent key comes back through
@@ -307,7 +306,7 @@ Public Class DALRERIXTextbox
     ''' Normalises the text for the input type. Enter runs it and Validated runs it again
     ''' afterwards, so it must accept its own output.
     ''' </summary>
-    Private Function Text1Validate() As Boolean
+    Private Function ValidateInput() As Boolean
         Dim mBlnValid As Boolean
 
         mBlnValid = True
@@ -328,7 +327,7 @@ Public Class DALRERIXTextbox
             Me.Text = SetDate(Me.Text, pFromDate, pToDate, pDateMode)
         End If
 
-        Text1Validate = mBlnValid
+        ValidateInput = mBlnValid
     End Function
 
     ''' <summary>
@@ -340,7 +339,6 @@ Public Class DALRERIXTextbox
 
         On Error Resume Next
 
-        Dim mDate As String = ""
         Dim dtDate As Date
         Dim mDest As Integer = 0
         Dim mPos As Integer
@@ -458,15 +456,11 @@ Public Class DALRERIXTextbox
         ' calls below raise on a length of -1 and are passed over, so the text stays empty.
         On Error Resume Next
 
-        Dim mDate As String = ""
         Dim dtDate As Date
         Dim mDest As Integer = 0
-        Dim mFormat As Integer
         Dim mPos As Integer
         Dim cnt As Integer
         Dim mInput As String = pdtDate
-        Dim DDMMYY As String
-        Dim MMYY As String
         Dim StrTemp As String
         Dim mDay As String
         Dim mMonth As String
@@ -522,22 +516,18 @@ Public Class DALRERIXTextbox
             mDay = Microsoft.VisualBasic.Left(StrTemp & "0000", 2)
             mMonth = "0"
             mYear = "0"
-            DDMMYY = StrTemp
         ElseIf Len(StrTemp) = 3 Then
             mDay = Microsoft.VisualBasic.Left(StrTemp, 2)
             mMonth = "0" & Mid$(StrTemp, 3, 1)
             mYear = "0"
-            DDMMYY = mMonth
         ElseIf Len(StrTemp) = 4 Then
             mDay = Microsoft.VisualBasic.Left(StrTemp, 2)
             mMonth = Mid$(StrTemp, 3, 2)
             mYear = "0"
-            DDMMYY = mMonth
         ElseIf Len(StrTemp) >= 5 Then
             mDay = Microsoft.VisualBasic.Left(StrTemp, 2)
             mMonth = Mid$(StrTemp, 3, 2)
             mYear = Mid$(StrTemp, 5, Len(StrTemp))
-            DDMMYY = mMonth
         End If
 
         ' Day 00 becomes 01. Month 00, a month above 12 or a missing month falls back to the
@@ -558,14 +548,12 @@ Public Class DALRERIXTextbox
                 Else
                     SetDate = Trim(mDay & "/" & mMonth & "/" & mYear)
                     dtDate = CDate("01/" & mMonth & "/" & mYear)
-                    StrTemp = Microsoft.VisualBasic.Left(SetDate, 2)
                     ' A day past the end of the month resets to 01, so 31/04/2024 gives
                     ' 01/04/2024.
                     If Date.DaysInMonth(dtDate.Year, dtDate.Month) < Val(Microsoft.VisualBasic.Left(SetDate, 2)) Then
                         mDay = "01"
                         SetDate = mDay & Microsoft.VisualBasic.Right(SetDate, Len(SetDate) - 2)
                     End If
-                    SetDate = SetDate
                     Exit Function
                 End If
             End If
@@ -579,12 +567,10 @@ Public Class DALRERIXTextbox
             Else
                 SetDate = Trim(mDay & "/" & mMonth & "/" & mYear)
                 dtDate = CDate("01/" & mMonth & "/" & mYear)
-                StrTemp = Microsoft.VisualBasic.Left(SetDate, 2)
                 If Date.DaysInMonth(dtDate.Year, dtDate.Month) < Val(Microsoft.VisualBasic.Left(SetDate, 2)) Then
                     mDay = "01"
                     SetDate = mDay & Microsoft.VisualBasic.Right(SetDate, Len(SetDate) - 2)
                 End If
-                SetDate = SetDate
                 Exit Function
             End If
         End If
@@ -650,7 +636,7 @@ Public Class DALRERIXTextbox
 
     ''' <summary>
     ''' Leave runs before Validated, so formatted numbers are formatted here and again by
-    ''' Text1Validate.
+    ''' ValidateInput.
     ''' </summary>
     Private Sub DALRERIXTextbox_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
         Me.BackColor = GlobalBackColor
@@ -666,7 +652,7 @@ Public Class DALRERIXTextbox
     End Sub
 
     Private Sub DALRERIXTextbox_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Validated
-        Text1Validate()
+        ValidateInput()
     End Sub
 
 End Class
