@@ -128,7 +128,7 @@ Public Class DataGridOptions
 
         ' Handle KeyPress events.
         If DataGridView1.CurrentCell.ColumnIndex = 1 And _
-           Asc(e.KeyChar) <> 13 Then
+           Asc(e.KeyChar) <> Keys.Enter Then
 
             Exit Sub
 

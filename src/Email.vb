@@ -179,7 +179,6 @@ Public Class Email
         End Try
     End Sub
     Sub CheckDatabase()
-        Dim fun As New Functions
         Dim RsCode As New Recordset()
         Try
             If cnMail.State = ADODB.ObjectStateEnum.adStateOpen Then
@@ -226,7 +225,7 @@ Public Class Email
             CheckMailValid = False
         End If
     End Function
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
+    Private Sub btnSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
         Dim blnSend As Boolean
         Dim x As Integer
         If isDBFound = False Then

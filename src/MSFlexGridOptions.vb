@@ -2,13 +2,13 @@ Public Class MSFlexGridOptions
 
     Dim gstrTemp As String
     Dim gReportName As String
-    Dim NewMsflexGrid As New AxMSFlexGridLib.AxMSFlexGrid
+    Dim SourceGrid As New AxMSFlexGridLib.AxMSFlexGrid
 
     Public Sub LoadMSFlexGridViewSettings(ByRef Grid As AxMSFlexGridLib.AxMSFlexGrid, ByVal ReportName As String)
         On Error GoTo Err_LoadMSFlexGridViewSettings
         Dim iloop As Integer
         ' This keeps the caller's grid so Save and Reset can reload it.
-        NewMsflexGrid = Grid
+        SourceGrid = Grid
         gReportName = ReportName
         ' Columns 0 and 2 have zero width, but they carry the original column index and width that
         ' Save reads back.
@@ -223,14 +223,14 @@ Err_LoadMSFlexGridViewSettings:
         ' The INI must be written before the reload, because the grid is rebuilt from the stored
         ' settings.
         Call fun.WriteINI("MSFlexGrid", Trim(gReportName), gstrTemp, GridFilePath, "")
-        Call fun.LoadMSFlexGridSettings(NewMsflexGrid, Trim(gReportName))
+        Call fun.LoadMSFlexGridSettings(SourceGrid, Trim(gReportName))
         Me.Close()
 
     End Sub
 
     Private Sub cmdReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReset.Click
         Call fun.WriteINI("MSFlexGrid", Trim(gReportName), "", GridFilePath, "")
-        Call fun.LoadMSFlexGridSettings(NewMsflexGrid, Trim(gReportName))
+        Call fun.LoadMSFlexGridSettings(SourceGrid, Trim(gReportName))
         Me.Close()
     End Sub
 

@@ -58,7 +58,7 @@ Public Class PrintPreview
     Private m_PrintBitmap As Bitmap
     Private WithEvents m_PrintDocument As PrintDocument
 
-    Private NewDataGrid As DataGridView
+    Private SourceGrid As DataGridView
 
     Public Enum Print_Mode
         Printer = 1
@@ -330,13 +330,13 @@ Public Class PrintPreview
         Dim iCol As Integer
 
         TotalColWidth = 0
-        NewDataGrid = DGrid
+        SourceGrid = DGrid
         If DGrid.ColumnHeadersVisible = True Then
-            NewDataGrid.ColumnHeadersVisible = True
+            SourceGrid.ColumnHeadersVisible = True
         End If
         'calculate Column Width
-        For iCol = 0 To NewDataGrid.ColumnCount - 1
-            TotalColWidth = TotalColWidth + NewDataGrid.Columns(iCol).Width()
+        For iCol = 0 To SourceGrid.ColumnCount - 1
+            TotalColWidth = TotalColWidth + SourceGrid.Columns(iCol).Width()
         Next
 
     End Sub
@@ -402,26 +402,23 @@ Public Class PrintPreview
 
             Dim g As Graphics
             Dim img As Bitmap
-            Dim itmp
-            Dim y As Integer
+            Dim iRow As Integer
             Dim PageItem As Short
             Dim PenRectangle As New Pen(Color.Black, 2)
             Dim FontName As String
             Dim FontSize As Integer
-            Dim PS As New PaperSize("My Custom Paper Size", OriginalPageWidth, OriginalPageHeight)
             Me.Cursor = Cursors.WaitCursor
             PageItem = 1
             Dim FirstTime As Boolean = True
 
-            FontName = NewDataGrid.Font.Name
-            FontSize = NewDataGrid.Font.Size
+            FontName = SourceGrid.Font.Name
+            FontSize = SourceGrid.Font.Size
             AdjustPosition = 0
             AdjustPosition = GetTextHeight("A", New Font(FontName, FontSize))
 
-            itmp = False
             ' With no rows, g is never set. The first drawing call after the loop then raises, and
             ' the Catch message is shown.
-            For y = 0 To NewDataGrid.Rows.Count - 1
+            For iRow = 0 To SourceGrid.Rows.Count - 1
                 'Define the grid first row cooridnates one time only
                 pX = LeftMargin
                 If FirstTime = True Then
@@ -458,7 +455,7 @@ Public Class PrintPreview
                     If Trim(Title1) <> "" Or Trim(Title2) <> "" Then g.DrawLine(Pens.Black, 0 + LeftMargin, pY, PageWidth - RightMargin, pY)
                 End If
                 If FirstTime = True Then
-                    If NewDataGrid.ColumnHeadersVisible = True Then 'print heading
+                    If SourceGrid.ColumnHeadersVisible = True Then 'print heading
                         pX = LeftMargin
                         ' Row 0 is passed only so that its height is used for the heading line.
                         PrintRow(g, 0, pX, pY, True)
@@ -466,14 +463,14 @@ Public Class PrintPreview
                     End If
                 End If
                 pX = LeftMargin
-                PrintRow(g, y, pX, pY)
+                PrintRow(g, iRow, pX, pY)
 
                 FirstTime = False
 
                 ' This check runs after a row is drawn, so the last row on a page may reach past
                 ' the limit. The grid's last row ends no page here: its page is finished, with the
                 ' footer, after the loop.
-                If pY >= PageHeight - (BottomMargin + TopMargin) And y < NewDataGrid.Rows.Count - 1 Then
+                If pY >= PageHeight - (BottomMargin + TopMargin) And iRow < SourceGrid.Rows.Count - 1 Then
                     PageItem = PageItem + 1
                     If PageItem > PageTo Then
                         PageItem = PageItem - 1
@@ -633,7 +630,7 @@ Public Class PrintPreview
             Dim pPosY As Single
             Dim pLayoutHeight As Single
             Dim pAlignment As DataGridViewContentAlignment
-            Dim pMShow As Integer
+            Dim pRowHeight As Integer
             Dim pFontName As String
             Dim pFontSize As Integer
             Dim pStyle As FontStyle
@@ -641,28 +638,28 @@ Public Class PrintPreview
 
             Dim MyFormat As New StringFormat(StringFormatFlags.NoWrap)
 
-            pMShow = NewDataGrid.Rows(pRow).Height
+            pRowHeight = SourceGrid.Rows(pRow).Height
             'Define the coordinates
             'get the starting X coordinate
             pCurrentX = LeftMargin
             ' Selecting the row changes the selection in the caller's grid, because this is the
             ' same object that was passed to LoadGrid.
-            NewDataGrid.Rows(pRow).Selected = True
-            For i = 0 To NewDataGrid.Columns.Count - 1
+            SourceGrid.Rows(pRow).Selected = True
+            For i = 0 To SourceGrid.Columns.Count - 1
                 ' Columns 10 pixels wide or narrower are treated as hidden and take no space on
                 ' the page.
-                If NewDataGrid.Columns(i).Width > 10 Then
+                If SourceGrid.Columns(i).Width > 10 Then
 
                     If pHeading = True Then
-                        pMatter = NewDataGrid.Columns(i).HeaderText
+                        pMatter = SourceGrid.Columns(i).HeaderText
                     Else
                         ' An empty database value prints as blank text.
-                        pMatter = NewDataGrid(i, pRow).Value & ""
+                        pMatter = SourceGrid(i, pRow).Value & ""
                     End If
 
-                    pWidth = NewDataGrid.Columns(i).Width  'column width
+                    pWidth = SourceGrid.Columns(i).Width  'column width
 
-                    pAlignment = NewDataGrid.Columns(i).DefaultCellStyle.Alignment
+                    pAlignment = SourceGrid.Columns(i).DefaultCellStyle.Alignment
 
                     ' Only the three Middle alignments are mapped. Any other alignment prints left
                     ' aligned.
@@ -681,18 +678,18 @@ Public Class PrintPreview
                     pPosX = pCurrentX
                     pPosY = pCurrentY
                     pLayoutHeight = 100
-                    pFontName = NewDataGrid.Font.Name
-                    pFontSize = NewDataGrid.Font.Size
+                    pFontName = SourceGrid.Font.Name
+                    pFontSize = SourceGrid.Font.Size
                     If pHeading = True Then
                         pStyle = FontStyle.Bold
                     Else
-                        pStyle = NewDataGrid.Font.Style
+                        pStyle = SourceGrid.Font.Style
                     End If
                     Dim pFont As New Font(pFontName, pFontSize, pStyle)
 
                     ' This centres the text vertically in the row. Example: a 22 pixel row with a
                     ' text height of 15 moves the text down by 3.5.
-                    pAdjust = pMShow - AdjustPosition
+                    pAdjust = pRowHeight - AdjustPosition
                     If pAdjust > 0 Then
                         pPosY = pPosY + (pAdjust / 2)
                     End If
@@ -704,7 +701,7 @@ Public Class PrintPreview
                 End If
             Next
             ' Rows advance by the grid's row height, so one screen pixel maps to one page unit.
-            pCurrentY = pCurrentY + pMShow  'height of the row
+            pCurrentY = pCurrentY + pRowHeight  'height of the row
             MyFormat.Dispose()
         Catch Expected As Exception
             MessageBox.Show("Error Found..." & vbCrLf & "Error No : " & Err.Number & vbCrLf _
@@ -720,7 +717,7 @@ Public Class PrintPreview
             Dim pPosX As Single
             Dim pPosY As Single
             Dim pLayoutHeight As Single
-            Dim pMShow As Integer
+            Dim pRowHeight As Integer
             Dim pFontName As String
             Dim pFontSize As Integer
             Dim pStyle As FontStyle
@@ -833,7 +830,7 @@ Public Class PrintPreview
         LoadPreview(PageFrom, PageTo)
     End Sub
 
-    Private Sub Button6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picExit.Click
+    Private Sub picExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picExit.Click
         Me.Close()
     End Sub
 
