@@ -9,7 +9,7 @@ Public Class ProgressPie
     Dim midColor As Color = Color.ForestGreen
     Dim outlineColor As Color = Color.GreenYellow
     Dim highColor As Color = Color.Lime
-    Dim bglowColor As Color = Color.DarkGreen
+    Dim lowColor As Color = Color.DarkGreen
     
     ''' <summary>
     ''' Start offset of the filled wedge in degrees, advanced by the timer and kept within 0..355.
@@ -57,10 +57,10 @@ Public Class ProgressPie
 
     Public Property [PieLowerColor]() As Color
         Get
-            Return bglowColor
+            Return lowColor
         End Get
         Set(ByVal Value As Color)
-            bglowColor = Value
+            lowColor = Value
         End Set
     End Property
 
@@ -138,9 +138,9 @@ Public Class ProgressPie
         ' An empty pie gets a semi-transparent background with alpha 155; otherwise the background
         ' is opaque.
         If val = 0 Then
-            theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(155, highColor.R / 2, highColor.G / 2, highColor.B / 2), Color.FromArgb(155, bglowColor.R / 3, bglowColor.G / 3, bglowColor.B / 3), 90.0F, True)
+            theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(155, highColor.R / 2, highColor.G / 2, highColor.B / 2), Color.FromArgb(155, lowColor.R / 3, lowColor.G / 3, lowColor.B / 3), 90.0F, True)
         Else
-            theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(highColor.R / 2, highColor.G / 2, highColor.B / 2), Color.FromArgb(bglowColor.R / 3, bglowColor.G / 3, bglowColor.B / 3), 90.0F, True)
+            theBackgroundBrush = New Drawing2D.LinearGradientBrush(theOuterRectangle, Color.FromArgb(highColor.R / 2, highColor.G / 2, highColor.B / 2), Color.FromArgb(lowColor.R / 3, lowColor.G / 3, lowColor.B / 3), 90.0F, True)
         End If
         ' Arc opacity grows with progress: 50 of 100 gives alpha 128. A Maximum of 0 leaves the
         ' value 0, and so the arc transparent.
