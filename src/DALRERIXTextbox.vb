@@ -440,7 +440,7 @@ Public Class DALRERIXTextbox
             Exit Function
         End If
 
-        dtDate = New Date(CInt(Val(mYear)), CInt(Val(mMonth)), CInt(Val(mDay)))
+        dtDate = New Date(Val(mYear), Val(mMonth), Val(mDay))
         SetDateSetDateFormat = Format(dtDate, pDateFormat)
 
     End Function
@@ -562,7 +562,7 @@ Public Class DALRERIXTextbox
 
         ' With DateValidation off and no usable typed year, the current calendar year is used.
         If Not pDateValidation Then
-            mYear = CStr(Year(Today.Date))
+            mYear = Year(Today.Date)
             If Val(mYear) = 0 Then
             Else
                 SetDate = Trim(mDay & "/" & mMonth & "/" & mYear)

@@ -186,7 +186,7 @@ L0:
         '
         objKey = objKey.OpenSubKey(KeyName)
         '
-        GetValue = CStr(objKey.GetValue(ValueName, ""))
+        GetValue = objKey.GetValue(ValueName, "")
         '
         objKey.Close()
         objKey = Nothing
